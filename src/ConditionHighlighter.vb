@@ -1,0 +1,41 @@
+Imports System.Xml.XPath
+Imports System.Collections
+Imports System.Text.RegularExpressions
+
+''' <summary>
+''' Wraps the parts of a node's text that match the pattern stored for that node's path in spans
+''' with class e0.
+''' </summary>
+Public Class ConditionHighlighter
+
+    ''' <summary>
+    ''' Keys are prefixed paths from dok down, such as "m:dok/m:P". Values are regex patterns.
+    ''' </summary>
+    Private slTingimused As SortedList
+
+    Public Sub New(ByVal mustrid As SortedList)
+        slTingimused = mustrid
+    End Sub
+
+    'Nüüdne täpne - kontekstispetsiifiline - funktsioon 
+    Public Function v2rviline(ByVal xpn As XPathNavigator) As String
+        ' Working on a clone leaves the caller's navigator in place.
+        Dim xpn_move As XPathNavigator = xpn.Clone
+        Dim sXpath, sName As String
+        sXpath = xmlSchemaFuncs.NamespaceManager.LookupPrefix(xpn_move.NamespaceURI) & ":" & xpn_move.Name
+        ' The loop climbs at least once, so xpn must lie strictly below an element named dok.
+        Do
+            xpn_move.MoveToParent()
+            sName = xmlSchemaFuncs.NamespaceManager.LookupPrefix(xpn_move.NamespaceURI) & ":" & xpn_move.Name
+            sXpath = sName & "/" & sXpath
+        Loop Until xpn_move.LocalName = "dok"
+        If slTingimused.ContainsKey(sXpath) Then
+            ' Only capture group 1 is kept inside the span. For example, "(ma)" on "maja"
+            ' gives "<span class='e0'>ma</span>ja".
+            Return Regex.Replace(xpn.Value, slTingimused(sXpath).ToString, "<span class='e0'>$1</span>")
+        Else
+            Return xpn.Value
+        End If
+    End Function
+
+End Class
