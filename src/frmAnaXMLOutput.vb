@@ -9,7 +9,7 @@ Public Class frmAnaXMLOutput
     ''' The dialog comes from frmMain, so filter, title, selection mode and file name are set again
     ''' before every use.
     ''' </summary>
-    Private dlgOFD As OpenFileDialog = frmMain.dlgOFD ' Viide failidialoogile
+    Private dlgOFD As OpenFileDialog = frmMain.OpenDialog ' Viide failidialoogile
     Private xmlFail As String = String.Empty ' Töödeldava XML faili nimi
 
     Private XSLTPuhasTekst As XslCompiledTransform
