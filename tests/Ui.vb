@@ -1,0 +1,131 @@
+Imports System.Reflection
+Imports System.Threading
+Imports System.Collections.Concurrent
+Imports System.Runtime.ExceptionServices
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Kõik vormid elavad ühel lõimel. Modaalsetele akendele (MsgBox, failidialoog, programmi
+''' dialoogid) vastab taimer järjekorras antud vastajatega, nagu kasutaja.
+''' </summary>
+Public Module Ui
+    Private ReadOnly töö As New BlockingCollection(Of Action)
+    Private lõim As Thread
+    Private taimer As System.Windows.Forms.Timer
+    Private ReadOnly vastajad As New Queue(Of Func(Of Form, Boolean))
+    Private ReadOnly käsitletud As New List(Of Form)
+    Public ReadOnly Teated As New List(Of String)
+
+    Public Sub Run(ByVal tegevus As Action)
+        If lõim Is Nothing Then
+            lõim = New Thread(Sub()
+                                  For Each t As Action In töö.GetConsumingEnumerable()
+                                      t()
+                                  Next
+                              End Sub)
+            lõim.IsBackground = True
+            lõim.SetApartmentState(ApartmentState.STA)
+            lõim.Start()
+        End If
+        Dim viga As ExceptionDispatchInfo = Nothing
+        Dim valmis As New ManualResetEventSlim
+        töö.Add(Sub()
+                    Try
+                        vastajad.Clear()
+                        Teated.Clear()
+                        tegevus()
+                    Catch ex As Exception
+                        viga = ExceptionDispatchInfo.Capture(ex)
+                    Finally
+                        For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+                            f.Close()
+                        Next
+                        valmis.Set()
+                    End Try
+                End Sub)
+        valmis.Wait()
+        If viga IsNot Nothing Then viga.Throw()
+    End Sub
+
+    ''' <summary>
+    ''' Programmi peaaken nagu programm selle loob (vaikeeksemplar), näidatud.
+    ''' </summary>
+    Public Function Peaaken() As belviTor.frmMain
+        Dim f As belviTor.frmMain = Global.belviTor.My.MyProject.Forms.frmMain
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Public Sub Vasta(ByVal ParamArray vastused() As Func(Of Form, Boolean))
+        For Each v In vastused
+            vastajad.Enqueue(v)
+        Next
+        If taimer Is Nothing Then
+            taimer = New System.Windows.Forms.Timer With {.Interval = 20}
+            AddHandler taimer.Tick, AddressOf tiksub
+        End If
+        taimer.Start()
+    End Sub
+
+    Public ReadOnly Property Vastamata As Integer
+        Get
+            Return vastajad.Count
+        End Get
+    End Property
+
+    Private Sub tiksub(ByVal sender As Object, ByVal e As EventArgs)
+        If vastajad.Count = 0 Then Return
+        For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+            If f.Visible AndAlso f.Modal AndAlso Not käsitletud.Contains(f) AndAlso vastajad.Peek()(f) Then
+                vastajad.Dequeue()
+                käsitletud.Add(f)
+                Return
+            End If
+        Next
+    End Sub
+
+    Private Function väli(ByVal o As Object, ByVal tüüp As Type, ByVal nimi As String) As Object
+        Return tüüp.GetField(nimi, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(o)
+    End Function
+
+    ''' <summary>Kirjutab failidialoogi faili nime, valib tüübi ja vajutab Ava/Salvesta.</summary>
+    Public Function Fail(ByVal dialoog As FileDialog, ByVal failitee As String, Optional ByVal tüüp As Integer = 0) As Func(Of Form, Boolean)
+        Return Function(f)
+                   If väli(dialoog, GetType(CommonDialog), "form") IsNot f Then Return False
+                   If tüüp > 0 Then CType(väli(dialoog, GetType(FileDialog), "fileTypeComboBox"), ComboBox).SelectedIndex = tüüp - 1
+                   CType(väli(dialoog, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = failitee
+                   CType(väli(dialoog, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>Jätab MsgBoxi teksti meelde ja vastab.</summary>
+    Public Function Teade(Optional ByVal vastus As DialogResult = DialogResult.OK) As Func(Of Form, Boolean)
+        Return Function(f)
+                   If Not f.GetType.Name = "MessageBoxForm" Then Return False
+                   Teated.Add(CStr(väli(f, f.GetType, "msgbox_text")))
+                   f.DialogResult = vastus
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>Programmi enda dialoog: tegevus vajutab selle nuppe.</summary>
+    Public Function Dialoog(Of T As Form)(ByVal tegevus As Action(Of T)) As Func(Of Form, Boolean)
+        Return Function(f)
+                   If Not TypeOf f Is T Then Return False
+                   tegevus(CType(f, T))
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>Ootab, kuni kõik vastajad on oma akna saanud.</summary>
+    Public Sub Oota()
+        Dim kuni As Date = Now.AddSeconds(20)
+        While vastajad.Count > 0 AndAlso Now < kuni
+            Application.DoEvents()
+            Thread.Sleep(10)
+        End While
+    End Sub
+End Module
