@@ -51,7 +51,11 @@ Public Module Ui
     ''' <summary>
     ''' Programmi peaaken nagu programm selle loob (vaikeeksemplar), näidatud.
     ''' </summary>
-    Public Function Peaaken() As belviTor.frmMain
+    Public Function Peaaken(Optional ByVal seadedAlles As Boolean = False) As belviTor.frmMain
+        If Not seadedAlles Then
+            Global.belviTor.My.Settings.lastData = String.Empty
+            Global.belviTor.My.Settings.ctlOnFront = String.Empty
+        End If
         Dim f As belviTor.frmMain = Global.belviTor.My.MyProject.Forms.frmMain
         f.Show()
         Application.DoEvents()
