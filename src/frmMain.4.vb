@@ -128,8 +128,8 @@ Partial Public Class frmMain
                             ' this piece continues the same sentence.
                             If Not jrgmise Then
                                 .WriteStartElement("L")
+                                nUrind += 1
                             End If
-                            nUrind += 1
 
                             vLsiNimi = lsTkid(slJ2rg)
 
@@ -269,7 +269,7 @@ Partial Public Class frmMain
                                         Else
                                             ' järgmine tükk on täht - KUI eelmine on punkt, siis pole veel punkt vaja jagada
                                             ' sarnaselt: Ott T.; siis on ka "Dr. Prof." jne. - ei ole lause, kui järgnev täht on suur ja esimene täht on suur(tud)
-                                            If System.Text.RegularExpressions.Regex.IsMatch(vLsiNimi, "(\p{Lu}\.)+\s$") Then
+                                            If System.Text.RegularExpressions.Regex.IsMatch(vLsiNimi, "(\p{Lu}\p{Ll}{0,3}\.)+\s$") Then
                                                 jrgmise = True
                                             Else
                                                 ' järgmine tükk on täht - SUUR - ja lause lõpetatud

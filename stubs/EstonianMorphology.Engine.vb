@@ -221,12 +221,13 @@ Partial Module EstonianMorphology
         laeAndmed()
         Dim sõna As String = Trim0(puhver)
         viimaneSõna = sõna
-        Dim võti As String = ilmaMärkideta(sõna).ToLower
+        ' sõna ümbert jäävad kirjavahemärgid analüüsist välja
+        Dim võti As String = System.Text.RegularExpressions.Regex.Replace(ilmaMärkideta(sõna).ToLower, "^\P{L}+|\P{L}+$", String.Empty)
         Dim read As New List(Of String)
         Dim lisaread As New List(Of String)
         For Each p As Paradigma In leksikon
             For Each vorm As String() In p.Vormid
-                If vorm(1).Length > 0 AndAlso vorm(1) = võti Then
+                If võti.Length > 0 AndAlso vorm(1) = võti Then
                     read.Add(sõna & " =" & tüveKuju(vorm(1), CInt(vorm(2))) & "  (" & vormikood(vorm(0), sVxljundvorm) _
                              & "  >" & ilmaMärkideta(p.Lemma) & " !" & p.Tüüp & "_" & p.Liik)
                 End If
@@ -238,10 +239,10 @@ Partial Module EstonianMorphology
                 If esi.Liik = "V" OrElse Not võti.StartsWith(esiosa) OrElse võti.Length = esiosa.Length Then Continue For
                 For Each p As Paradigma In leksikon
                     For Each vorm As String() In p.Vormid
-                        If vorm(1).Length > 0 AndAlso esiosa & vorm(1) = võti Then
-                            lisaread.Add(sõna & " =" & esiosa & "+" & tüveKuju(vorm(1), CInt(vorm(2))) & "  (" & vormikood(vorm(0), sVxljundvorm) _
-                                         & "  >" & esiosa & "+" & ilmaMärkideta(p.Lemma) & " !" & p.Tüüp & "_" & p.Liik)
-                        End If
+                        If vorm(1).Length = 0 OrElse esiosa & vorm(1) <> võti Then Continue For
+                        Dim rida As String = sõna & " =" & esiosa & "+" & tüveKuju(vorm(1), CInt(vorm(2))) & "  (" & vormikood(vorm(0), sVxljundvorm) _
+                                             & "  >" & esiosa & "+" & ilmaMärkideta(p.Lemma) & " !" & p.Tüüp & "_" & p.Liik
+                        If Not lisaread.Contains(rida) Then lisaread.Add(rida)
                     Next
                 Next
             Next

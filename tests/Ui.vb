@@ -98,6 +98,10 @@ Public Module Ui
     Public Function Fail(ByVal dialoog As FileDialog, ByVal failitee As String, Optional ByVal tüüp As Integer = 0) As Func(Of Form, Boolean)
         Return Function(f)
                    If väli(dialoog, GetType(CommonDialog), "form") IsNot f Then Return False
+                   If failitee Is Nothing Then
+                       CType(väli(dialoog, GetType(FileDialog), "cancelButton"), Button).PerformClick()
+                       Return True
+                   End If
                    If tüüp > 0 Then CType(väli(dialoog, GetType(FileDialog), "fileTypeComboBox"), ComboBox).SelectedIndex = tüüp - 1
                    CType(väli(dialoog, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = failitee
                    CType(väli(dialoog, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
@@ -122,6 +126,13 @@ Public Module Ui
                    tegevus(CType(f, T))
                    Return True
                End Function
+    End Function
+
+    ''' <summary>Uus tühi kaust testi failidele.</summary>
+    Public Function Kaust() As String
+        Dim k As String = Path.Combine(Path.GetTempPath(), "belviTor-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(k)
+        Return k
     End Function
 
     ''' <summary>Ootab, kuni kõik vastajad on oma akna saanud.</summary>
