@@ -69,4 +69,44 @@ Public Class TextFileTests
         Assert.Equal(0, dok.SelectNodes("//m:S[m:t = 'xyzq ']/m:mg", ns).Count)
     End Sub
 
+    <Fact>
+    Public Sub Käsurealt_TeisendabUtf8JaLõpetabPuuduvaFailigaAvabAkna()
+        Dim kaust As String = Ui.Kaust()
+        Dim väljund As String = Path.Combine(kaust, "tekst.out")
+        Dim programm As New ProcessStartInfo("mono", "belviTor.exe """ & sisend(kaust) & """ """ & väljund & """") With {.UseShellExecute = False}
+        Using p As Process = Process.Start(programm)
+            Assert.True(p.WaitForExit(60000))
+        End Using
+        Assert.Contains("#:) " & vbLf & "väga" & vbLf & "väga =väga+0  (ID  >väga !41_D", File.ReadAllText(väljund).Replace(vbCrLf, vbLf))
+
+        programm.Arguments = "belviTor.exe """ & Path.Combine(kaust, "puudub.txt") & """ """ & väljund & "2"""
+        Using p As Process = Process.Start(programm)
+            Assert.False(p.WaitForExit(5000))
+            p.Kill()
+        End Using
+        Assert.False(File.Exists(väljund & "2"))
+    End Sub
+
+    <Fact>
+    Public Sub Ava_LoobumineVõiSamaFailEiKirjutaMidagi()
+        Dim kaust As String = Ui.Kaust()
+        Dim fail As String = sisend(kaust)
+        Ui.Run(Sub()
+                   Dim f = Ui.Peaaken()
+                   Dim ok = Ui.Dialoog(Of belviTor.frmDlgGetEncoding)(Sub(d) d.OK_Button.PerformClick())
+                   Ui.Vasta(Ui.Fail(f.OpenDialog, Nothing))
+                   f.tsmiAva.PerformClick()
+                   Ui.Vasta(Ui.Fail(f.OpenDialog, fail), Ui.Dialoog(Of belviTor.frmDlgGetEncoding)(Sub(d) d.Cancel_Button.PerformClick()))
+                   f.tsmiAva.PerformClick()
+                   Ui.Vasta(Ui.Fail(f.OpenDialog, fail), ok, Ui.Fail(f.SaveDialog, Nothing))
+                   f.tsmiAva.PerformClick()
+                   Ui.Vasta(Ui.Fail(f.OpenDialog, fail), ok, Ui.Fail(f.SaveDialog, fail, 1))
+                   f.tsmiAva.PerformClick()
+                   Assert.Equal(0, Ui.Vastamata)
+                   Assert.Equal(String.Empty, f.txtTulemus.Text)
+               End Sub)
+        Assert.Equal(New String() {fail}, Directory.GetFiles(kaust))
+        Assert.Equal(tekst, File.ReadAllText(fail))
+    End Sub
+
 End Class

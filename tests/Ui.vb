@@ -85,6 +85,7 @@ Public Module Ui
             If f.Visible AndAlso f.Modal AndAlso Not käsitletud.Contains(f) AndAlso vastajad.Peek()(f) Then
                 vastajad.Dequeue()
                 käsitletud.Add(f)
+                AddHandler f.VisibleChanged, Sub() If Not f.Visible Then käsitletud.Remove(f)
                 Return
             End If
         Next
@@ -94,7 +95,7 @@ Public Module Ui
         Return tüüp.GetField(nimi, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(o)
     End Function
 
-    ''' <summary>Kirjutab failidialoogi faili nime, valib tüübi ja vajutab Ava/Salvesta.</summary>
+    ''' <summary>Kirjutab failidialoogi faili nime (olemasoleva üle kirjutades), valib tüübi ja vajutab Ava/Salvesta; Nothing loobub.</summary>
     Public Function Fail(ByVal dialoog As FileDialog, ByVal failitee As String, Optional ByVal tüüp As Integer = 0) As Func(Of Form, Boolean)
         Return Function(f)
                    If väli(dialoog, GetType(CommonDialog), "form") IsNot f Then Return False
@@ -103,6 +104,7 @@ Public Module Ui
                        Return True
                    End If
                    If tüüp > 0 Then CType(väli(dialoog, GetType(FileDialog), "fileTypeComboBox"), ComboBox).SelectedIndex = tüüp - 1
+                   If TypeOf dialoog Is SaveFileDialog Then CType(dialoog, SaveFileDialog).OverwritePrompt = Not File.Exists(failitee)
                    CType(väli(dialoog, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = failitee
                    CType(väli(dialoog, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
                    Return True
