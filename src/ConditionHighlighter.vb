@@ -29,7 +29,8 @@ Public Class ConditionHighlighter
             sName = xmlSchemaFuncs.NamespaceManager.LookupPrefix(xpn_move.NamespaceURI) & ":" & xpn_move.Name
             sXpath = sName & "/" & sXpath
         Loop Until xpn_move.LocalName = "dok"
-        If slTingimused.ContainsKey(sXpath) Then
+        ' An empty pattern ("*", "=NULL" or a "§" predicate) highlights nothing.
+        If slTingimused.ContainsKey(sXpath) AndAlso CStr(slTingimused(sXpath)).Length > 0 Then
             ' Only capture group 1 is kept inside the span. For example, "(ma)" on "maja"
             ' gives "<span class='e0'>ma</span>ja".
             Return Regex.Replace(xpn.Value, slTingimused(sXpath).ToString, "<span class='e0'>$1</span>")

@@ -13,7 +13,7 @@ Public Module Ui
     Private ReadOnly töö As New BlockingCollection(Of Action)
     Private lõim As Thread
     Private taimer As System.Windows.Forms.Timer
-    Private ReadOnly vastajad As New Queue(Of Func(Of Form, Boolean))
+    Private ReadOnly vastajad As New List(Of Func(Of Form, Boolean))
     Private ReadOnly käsitletud As New List(Of Form)
     Public ReadOnly Teated As New List(Of String)
 
@@ -64,7 +64,7 @@ Public Module Ui
 
     Public Sub Vasta(ByVal ParamArray vastused() As Func(Of Form, Boolean))
         For Each v In vastused
-            vastajad.Enqueue(v)
+            vastajad.Add(v)
         Next
         If taimer Is Nothing Then
             taimer = New System.Windows.Forms.Timer With {.Interval = 20}
@@ -82,11 +82,22 @@ Public Module Ui
     Private Sub tiksub(ByVal sender As Object, ByVal e As EventArgs)
         If vastajad.Count = 0 Then Return
         For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
-            If f.Visible AndAlso f.Modal AndAlso Not käsitletud.Contains(f) AndAlso vastajad.Peek()(f) Then
-                vastajad.Dequeue()
+            If f.Visible AndAlso f.Modal AndAlso Not käsitletud.Contains(f) Then
+                ' Vastaja võetakse järjekorrast enne, kui ta tegutseb, sest tema avatud
+                ' modaalsetele akendele vastavad järgmised.
+                Dim v As Func(Of Form, Boolean) = vastajad(0)
+                vastajad.RemoveAt(0)
                 käsitletud.Add(f)
                 AddHandler f.VisibleChanged, Sub() If Not f.Visible Then käsitletud.Remove(f)
-                Return
+                ' Taimer ei tiksu omaenda Tick'i sees, seega pesastatud akendele vastab uus taimer.
+                Dim sisemine As New System.Windows.Forms.Timer With {.Interval = 20}
+                AddHandler sisemine.Tick, AddressOf tiksub
+                sisemine.Start()
+                Dim vastas As Boolean = v(f)
+                sisemine.Dispose()
+                If vastas Then Return
+                käsitletud.Remove(f)
+                vastajad.Insert(0, v)
             End If
         Next
     End Sub
