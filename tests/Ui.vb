@@ -156,4 +156,26 @@ Public Module Ui
             Thread.Sleep(10)
         End While
     End Sub
+    ''' <summary>
+    ''' Käivitab tegevuse uues rakendusdomeenis nagu programmi uus käivitus: mootori aseaine loeb
+    ''' oma failid uuesti ja Application.Restart annab seal NotSupportedExceptioni, mitte ei
+    ''' käivita testhosti uuesti. Tegevus paneb tulemused domeeni andmetesse "tulemus".
+    ''' </summary>
+    Public Function UuesDomeenis(ByVal tegevus As CrossAppDomainDelegate) As String()
+        Dim d As AppDomain = AppDomain.CreateDomain("programm", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            d.DoCallBack(tegevus)
+            Return CType(d.GetData("tulemus"), String())
+        Finally
+            AppDomain.Unload(d)
+        End Try
+    End Function
+
+    Public Sub Tulemus(ByVal ParamArray väärtused() As String)
+        AppDomain.CurrentDomain.SetData("tulemus", väärtused)
+    End Sub
+
+    Public Sub Tõsta(ByVal kontroll As Control, ByVal sündmus As String, ByVal e As EventArgs)
+        kontroll.GetType.GetMethod("On" & sündmus, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(kontroll, New Object() {e})
+    End Sub
 End Module
