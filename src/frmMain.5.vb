@@ -22,8 +22,8 @@ Partial Public Class frmMain
         strSõnastikuKood = String.Empty
         strNamespacePrefix = String.Empty
         strNamespaceURI = String.Empty
-        strFailiKaust = strFailInin.Substring(0, strFailInin.LastIndexOf("\"))
-        strFailTäielik = strFailInin.Substring(strFailInin.LastIndexOf("\") + 1)
+        strFailiKaust = strFailInin.Substring(0, strFailInin.LastIndexOf(IO.Path.DirectorySeparatorChar))
+        strFailTäielik = strFailInin.Substring(strFailInin.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
         strFailinimi = strFailTäielik.Substring(0, strFailTäielik.LastIndexOf("."))
 
         Dim xmlDok As System.Xml.XmlDocument = New System.Xml.XmlDocument()
@@ -98,8 +98,8 @@ Partial Public Class frmMain
             xmlDok = New System.Xml.XmlDocument
             xmlDok.XmlResolver = Nothing
             xmlDok.Load(strFailitee)
-            strFailiKaust = strFailitee.Substring(0, strFailitee.LastIndexOf("\"))
-            strFailTäielik = strFailitee.Substring(strFailitee.LastIndexOf("\") + 1)
+            strFailiKaust = strFailitee.Substring(0, strFailitee.LastIndexOf(IO.Path.DirectorySeparatorChar))
+            strFailTäielik = strFailitee.Substring(strFailitee.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
             strFailinimi = strFailTäielik.Substring(0, strFailTäielik.LastIndexOf("."))
             ' Entries that already have a grg are skipped, so running again on an output file
             ' adds no second grg. The query hard-codes the prefix "z", which is only defined

@@ -44,8 +44,8 @@ Partial Public Class frmMain
         Dim vocCode As String
         vocCode = String.Empty
 
-        strDir = fileName.Substring(0, fileName.LastIndexOf("\"))
-        docFileName = fileName.Substring(fileName.LastIndexOf("\") + 1)
+        strDir = fileName.Substring(0, fileName.LastIndexOf(IO.Path.DirectorySeparatorChar))
+        docFileName = fileName.Substring(fileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
         ' Every file name must contain "." or this Substring throws.
         strPath = docFileName.Substring(0, docFileName.LastIndexOf("."))
@@ -153,8 +153,8 @@ Partial Public Class frmMain
             xmlDoc = New XmlDocument
             xmlDoc.Load(volumeFile)
 
-            strDir = volumeFile.Substring(0, volumeFile.LastIndexOf("\"))
-            docFileName = volumeFile.Substring(volumeFile.LastIndexOf("\") + 1)
+            strDir = volumeFile.Substring(0, volumeFile.LastIndexOf(IO.Path.DirectorySeparatorChar))
+            docFileName = volumeFile.Substring(volumeFile.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
             strPath = docFileName.Substring(0, docFileName.LastIndexOf("."))
 

@@ -95,8 +95,8 @@ Partial Public Class frmMain
 
         ' The first selected file supplies the namespace and prefix for every file in the batch.
         Dim mvFile As String = OpenDialog.FileNames(0)
-        Dim xmlDir As String = mvFile.Substring(0, mvFile.LastIndexOf("\"))
-        Dim xmlFile As String = mvFile.Substring(mvFile.LastIndexOf("\") + 1)
+        Dim xmlDir As String = mvFile.Substring(0, mvFile.LastIndexOf(IO.Path.DirectorySeparatorChar))
+        Dim xmlFile As String = mvFile.Substring(mvFile.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
         Dim baName As String = xmlFile.Substring(0, xmlFile.LastIndexOf("."))
 
         Dim dictCode As String = String.Empty
@@ -205,9 +205,9 @@ Partial Public Class frmMain
             xmlDoc.XmlResolver = Nothing
             xmlDoc.Load(jooksevXML)
 
-            xmlDir2 = jooksevXML.Substring(0, jooksevXML.LastIndexOf("\"))
+            xmlDir2 = jooksevXML.Substring(0, jooksevXML.LastIndexOf(IO.Path.DirectorySeparatorChar))
 
-            xmlFile = jooksevXML.Substring(jooksevXML.LastIndexOf("\") + 1)
+            xmlFile = jooksevXML.Substring(jooksevXML.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
             baseName = xmlFile.Substring(0, xmlFile.LastIndexOf("."))
             ' These attributes belong to this document and are cloned on every use, because one
             ' attribute node can be attached to only one element.

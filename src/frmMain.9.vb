@@ -24,11 +24,11 @@ Partial Public Class frmMain
 
         Dim filenameFull As String = OpenDialog.FileNames(0)
         path = String.Empty : filename = String.Empty : taag = String.Empty : xmlnsep = String.Empty : namespaceuri = String.Empty
-        ' The full path must contain a backslash and the name a dot; otherwise LastIndexOf gives
-        ' -1 and Substring throws. For example, "C:\data\psv1_org.xml" gives path "C:\data" and
-        ' filename "psv1_org".
-        path = filenameFull.Substring(0, filenameFull.LastIndexOf("\"c))
-        filename = filenameFull.Substring(filenameFull.LastIndexOf("\"c) + 1)
+        ' The full path must contain the platform's folder separator and the name a dot; otherwise
+        ' LastIndexOf gives -1 and Substring throws. For example, "C:\data\psv1_org.xml" gives path
+        ' "C:\data" and filename "psv1_org".
+        path = filenameFull.Substring(0, filenameFull.LastIndexOf(IO.Path.DirectorySeparatorChar))
+        filename = filenameFull.Substring(filenameFull.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
         filename = filename.Substring(0, filename.LastIndexOf("."c))
 
@@ -117,8 +117,8 @@ Partial Public Class frmMain
 
             syn = New System.Xml.XmlDocument() : syn.Load(filename2)
 
-            path = filename2.Substring(0, filename2.LastIndexOf("\"c))
-            filename = filename2.Substring(filename2.LastIndexOf("\"c) + 1)
+            path = filename2.Substring(0, filename2.LastIndexOf(IO.Path.DirectorySeparatorChar))
+            filename = filename2.Substring(filename2.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
             filename = filename.Substring(0, filename.LastIndexOf("."c))
 
             ' Entries left from an earlier run are removed first, but only mfp elements whose sole
