@@ -135,4 +135,32 @@ Public Class DictionaryTests
         Assert.Equal("#", tekst(dok, "//p:mg[p:mag/p:m = 'xyzq']/p:sl"))
     End Sub
 
+    <Fact>
+    Public Sub KõikKäsitlejad_KeelduvadValestNimestJaTeisestSõnastikust()
+        Dim kaust As String = Ui.Kaust()
+        Dim vale = köide(kaust, "abc1_org.xml", "z", "vsl", "<A/>")
+        Dim psv = köide(kaust, "psv1_org.xml", "c", "psv", "<A/>")
+        Dim vsl = köide(kaust, "vsl1.xml", "z", "vsl", "<A/>")
+        Dim vslOrg = köide(kaust, "vsl1_org.xml", "z", "vsl", "<A/>")
+        Dim teated As New List(Of String)
+        Ui.Run(Sub()
+                   Dim f = Ui.Peaaken()
+                   For Each punkt In New ToolStripMenuItem() {f.MorfKirjeteLisamineToolStripMenuItem, f.MorfKirjeteLisamineEXToolStripMenuItem, f.tsmiPSVMorfo, f.SõnaliigidSPToolStripMenuItem}
+                       teated.Add(käivita(punkt, vale, Ui.Teade())(0))
+                       teated.Add(käivita(punkt, If(punkt Is f.tsmiPSVMorfo, vslOrg, psv), Ui.Teade())(0))
+                       teated.Add(käivita(punkt, vsl, Ui.Teade(DialogResult.No))(0))
+                   Next
+               End Sub)
+        Assert.Equal(12, teated.Count)
+        For i As Integer = 0 To 3
+            Assert.Equal("Faili nimi peab algama sõnastiku koodiga ('abc' != 'vsl') ning neljas märk peab olema köite number!", teated(3 * i))
+            Assert.StartsWith("Teisenduse käigus kirjutatakse ka algsed XML failid üle.", teated(3 * i + 2))
+        Next
+        Assert.Equal("Morf. kirjeid saab tekitada siin vaid võõrsõnade leksikonis (vsl)!", teated(1))
+        Assert.Equal("Morf. kirjeid saab tekitada siin vaid Eesti-X, EPF baasis (ex_, epf)!", teated(4))
+        Assert.Equal("Morf. kirjeid saab tekitada siin vaid põhisõnavara sõnastiku jaoks (psv)!", teated(7))
+        Assert.Equal("See siin tahab sõnaperedes lisada sõnaliike ('psv')!", teated(10))
+        Assert.Equal(4, Directory.GetFiles(kaust).Length)
+    End Sub
+
 End Class
