@@ -20,7 +20,7 @@ Public Class DictionaryTests
         Return Ui.Teated.ToArray
     End Function
 
-    Private Shared Function loe(ByVal fail As String, ByVal eesliide As String) As XmlDocument
+    Private Shared Function loe(ByVal fail As String) As XmlDocument
         Dim dok As New XmlDocument
         dok.Load(fail)
         Return dok
@@ -49,7 +49,7 @@ Public Class DictionaryTests
                    Dim f = Ui.Peaaken()
                    Assert.Equal("OK...", käivita(f.MorfKirjeteLisamineToolStripMenuItem, fail, Ui.Teade())(0).Split(CChar(vbCr))(0))
                End Sub)
-        Dim dok = loe(Path.Combine(kaust, "vsl1_uus.xml"), "z")
+        Dim dok = loe(Path.Combine(kaust, "vsl1_uus.xml"))
         Assert.Equal("banaan|22|S", tekst(dok, "//z:mg[z:m = 'banaan']/z:grg/*"))
         Assert.Equal("grg", dok.SelectSingleNode("//*[local-name() = 's']").PreviousSibling.LocalName)
         Assert.Equal("analüüsi[ma|27|V", tekst(dok, "//z:mg[z:m = 'analüüsima']/z:grg/*"))
@@ -74,7 +74,7 @@ Public Class DictionaryTests
                    Dim f = Ui.Peaaken()
                    käivita(f.MorfKirjeteLisamineEXToolStripMenuItem, fail, Ui.Teade())
                End Sub)
-        Dim dok = loe(Path.Combine(kaust, "ex_1_uus.xml"), "x")
+        Dim dok = loe(Path.Combine(kaust, "ex_1_uus.xml"))
         Assert.Equal("õpik õpik[u õpik[ut -, õpik[ute õpik[uid", tekst(dok, "//x:mg[x:m = 'õpik']/x:grp/x:mfp/x:mkg/x:mk"))
         Assert.Equal("2", tekst(dok, "//x:mg[x:m = 'õpik']/x:grp/@x:g"))
         Assert.Equal("küünal küün[la küünal[t -, küünal[de küün[laid", tekst(dok, "//x:mg[x:m = 'küünal']/x:grp/x:mfp/x:mkg/x:mk"))
@@ -97,7 +97,7 @@ Public Class DictionaryTests
                    käivita(f.tsmiPSVMorfo, fail, Ui.Teade())
                End Sub)
         For Each nimi As String In New String() {"psv1_uus_i.xml", "psv1_uus.xml"}
-            Dim dok = loe(Path.Combine(kaust, nimi), "c")
+            Dim dok = loe(Path.Combine(kaust, nimi))
             Assert.Equal("19|2", tekst(dok, "//c:mg[c:m = 'tähis']/c:mfp/c:mt"))
             Assert.Equal("tähis|tähis[e|tähis[t|tähise[d|tähis[te|tähis[eid", tekst(dok, "//c:mg[c:m = 'tähis']/c:mfp[1]/c:gkg/c:mvg/c:mvgp/c:mv"))
             Assert.Equal("sg|pl", tekst(dok, "//c:mg[c:m = 'tähis']/c:mfp[1]/c:gkg/@c:gkn"))
@@ -124,7 +124,7 @@ Public Class DictionaryTests
                    Dim f = Ui.Peaaken()
                    käivita(f.SõnaliigidSPToolStripMenuItem, fail, Ui.Teade())
                End Sub)
-        Dim dok = loe(Path.Combine(kaust, "sp_1_uus.xml"), "p")
+        Dim dok = loe(Path.Combine(kaust, "sp_1_uus.xml"))
         Assert.Equal("I", tekst(dok, "//p:mg[p:mag/p:m = 'ahoi']/p:sl[@p:ge = 'g']"))
         Assert.Equal("A|S", tekst(dok, "//p:mg[p:mag/p:m = 'kala']/p:sl[@p:ge = 'e'] | //p:mg[p:mag/p:m = 'kala']/p:sl2"))
         Assert.Equal("dg", dok.SelectSingleNode("//*[local-name() = 'sl2']").NextSibling.LocalName)

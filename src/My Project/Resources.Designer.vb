@@ -1,6 +1,3 @@
-Option Strict On
-Option Explicit On
-
 Namespace My.Resources
 
     <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(), _
