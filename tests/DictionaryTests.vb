@@ -113,7 +113,7 @@ Public Class DictionaryTests
         Dim kaust As String = Ui.Kaust()
         Dim fail As String = köide(kaust, "sp_1_org.xml", "p", "sp",
             "<A>" &
-            "<mg><mag><m>ahoi</m></mag></mg>" &
+            "<mg><mag><m>ahoi</m></mag></mg><mg><mag><m>ehkkí</m></mag></mg>" &
             "<mg><mag><m>kala</m></mag><sl>adj</sl><dg>x</dg></mg>" &
             "<mg><mag><m>Tallinn</m></mag></mg>" &
             "<mg><mag><m @mm=""1"">raud</m></mag><sl>subst</sl><sl>pref</sl></mg>" &
@@ -126,6 +126,7 @@ Public Class DictionaryTests
                End Sub)
         Dim dok = loe(Path.Combine(kaust, "sp_1_uus.xml"))
         Assert.Equal("I", tekst(dok, "//p:mg[p:mag/p:m = 'ahoi']/p:sl[@p:ge = 'g']"))
+        Assert.Equal("J", tekst(dok, "//p:mg[p:mag/p:m = 'ehkkí']/p:sl"))
         Assert.Equal("A|S", tekst(dok, "//p:mg[p:mag/p:m = 'kala']/p:sl[@p:ge = 'e'] | //p:mg[p:mag/p:m = 'kala']/p:sl2"))
         Assert.Equal("dg", dok.SelectSingleNode("//*[local-name() = 'sl2']").NextSibling.LocalName)
         Assert.Equal("H", tekst(dok, "//p:mg[p:mag/p:m = 'Tallinn']/p:sl"))
