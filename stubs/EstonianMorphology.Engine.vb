@@ -94,14 +94,17 @@ Partial Module EstonianMorphology
         Next
     End Sub
 
+    ' andmefaili read ilma tühjade ja ";"-kommentaarideta
+    Private Function andmeread(ByVal fail As String, ByVal kodeering As Encoding) As IEnumerable(Of String)
+        Return File.ReadAllLines(fail, kodeering).Select(Function(r) r.Trim).Where(Function(r) r.Length > 0 AndAlso Not r.StartsWith(";"))
+    End Function
+
     Private Sub laeAndmed()
         If leksikon IsNot Nothing Then Return
         leksikon = New List(Of Paradigma)
         rühmad = New List(Of Lugemine)
         Dim failitee As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "leksikon.txt")
-        For Each rida As String In File.ReadAllLines(failitee, Encoding.UTF8)
-            rida = rida.Trim
-            If rida.Length = 0 OrElse rida.StartsWith(";") Then Continue For
+        For Each rida As String In andmeread(failitee, Encoding.UTF8)
             Dim v() As String = rida.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
             Dim p As New Paradigma
             Dim tl() As String = v(1).Split("_"c)
@@ -155,9 +158,7 @@ Partial Module EstonianMorphology
         vormikoodid = New Dictionary(Of String, String())
         tuletisKoodid = New List(Of String)
         Dim osa As String = String.Empty
-        For Each rida As String In File.ReadAllLines("fcodes.ini", Encoding.Default)
-            rida = rida.Trim
-            If rida.Length = 0 OrElse rida.StartsWith(";") Then Continue For
+        For Each rida As String In andmeread("fcodes.ini", Encoding.Default)
             If rida.StartsWith("@") Then
                 osa = rida
             ElseIf osa = String.Empty Then
@@ -170,9 +171,7 @@ Partial Module EstonianMorphology
 
         erandid = New Dictionary(Of String, List(Of String))
         If File.Exists("typedet.exc") Then
-            For Each rida As String In File.ReadAllLines("typedet.exc", Encoding.Default)
-                rida = rida.Trim
-                If rida.Length = 0 OrElse rida.StartsWith(";") Then Continue For
+            For Each rida As String In andmeread("typedet.exc", Encoding.Default)
                 Dim v() As String = System.Text.RegularExpressions.Regex.Split(rida, "\s+")
                 If Not erandid.ContainsKey(v(0)) Then erandid.Add(v(0), New List(Of String))
                 For Each tüübid As String In v(1).Split("|"c)
@@ -217,6 +216,12 @@ Partial Module EstonianMorphology
         Return tulemus
     End Function
 
+    ' analüüsirida "<sõna> =<tüvi>  (<kood>  ><lemma> !<tüüp>_<sõnaliik>"; liitsõnal on ees esiosa ja "+"
+    Private Function analüüsiRida(ByVal sõna As String, ByVal esiosa As String, ByVal vorm As String(), ByVal p As Paradigma) As String
+        Return sõna & " =" & esiosa & tüveKuju(vorm(1), CInt(vorm(2))) & "  (" & vormikood(vorm(0), sVxljundvorm) _
+               & "  >" & esiosa & ilmaMärkideta(p.Lemma) & " !" & p.Tüüp & "_" & p.Liik
+    End Function
+
     Public Sub analyys(ByRef puhver As String, ByVal pikkus As Integer)
         laeAndmed()
         Dim sõna As String = Trim0(puhver)
@@ -227,10 +232,7 @@ Partial Module EstonianMorphology
         Dim lisaread As New List(Of String)
         For Each p As Paradigma In leksikon
             For Each vorm As String() In p.Vormid
-                If võti.Length > 0 AndAlso vorm(1) = võti Then
-                    read.Add(sõna & " =" & tüveKuju(vorm(1), CInt(vorm(2))) & "  (" & vormikood(vorm(0), sVxljundvorm) _
-                             & "  >" & ilmaMärkideta(p.Lemma) & " !" & p.Tüüp & "_" & p.Liik)
-                End If
+                If võti.Length > 0 AndAlso vorm(1) = võti Then read.Add(analüüsiRida(sõna, String.Empty, vorm, p))
             Next
         Next
         If sLiitsqna = 1 Then
@@ -240,8 +242,7 @@ Partial Module EstonianMorphology
                 For Each p As Paradigma In leksikon
                     For Each vorm As String() In p.Vormid
                         If vorm(1).Length = 0 OrElse esiosa & vorm(1) <> võti Then Continue For
-                        Dim rida As String = sõna & " =" & esiosa & "+" & tüveKuju(vorm(1), CInt(vorm(2))) & "  (" & vormikood(vorm(0), sVxljundvorm) _
-                                             & "  >" & esiosa & "+" & ilmaMärkideta(p.Lemma) & " !" & p.Tüüp & "_" & p.Liik
+                        Dim rida As String = analüüsiRida(sõna, esiosa & "+", vorm, p)
                         If Not lisaread.Contains(rida) Then lisaread.Add(rida)
                     Next
                 Next

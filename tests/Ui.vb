@@ -102,22 +102,23 @@ Public Module Ui
         Next
     End Sub
 
-    Private Function väli(ByVal o As Object, ByVal tüüp As Type, ByVal nimi As String) As Object
+    ''' <summary>Mono vormi või vormi enda privaatne väli.</summary>
+    Public Function Väli(ByVal o As Object, ByVal tüüp As Type, ByVal nimi As String) As Object
         Return tüüp.GetField(nimi, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(o)
     End Function
 
     ''' <summary>Kirjutab failidialoogi faili nime (olemasoleva üle kirjutades), valib tüübi ja vajutab Ava/Salvesta; Nothing loobub.</summary>
     Public Function Fail(ByVal dialoog As FileDialog, ByVal failitee As String, Optional ByVal tüüp As Integer = 0) As Func(Of Form, Boolean)
         Return Function(f)
-                   If väli(dialoog, GetType(CommonDialog), "form") IsNot f Then Return False
+                   If Väli(dialoog, GetType(CommonDialog), "form") IsNot f Then Return False
                    If failitee Is Nothing Then
-                       CType(väli(dialoog, GetType(FileDialog), "cancelButton"), Button).PerformClick()
+                       CType(Väli(dialoog, GetType(FileDialog), "cancelButton"), Button).PerformClick()
                        Return True
                    End If
-                   If tüüp > 0 Then CType(väli(dialoog, GetType(FileDialog), "fileTypeComboBox"), ComboBox).SelectedIndex = tüüp - 1
+                   If tüüp > 0 Then CType(Väli(dialoog, GetType(FileDialog), "fileTypeComboBox"), ComboBox).SelectedIndex = tüüp - 1
                    If TypeOf dialoog Is SaveFileDialog Then CType(dialoog, SaveFileDialog).OverwritePrompt = Not File.Exists(failitee)
-                   CType(väli(dialoog, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = failitee
-                   CType(väli(dialoog, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
+                   CType(Väli(dialoog, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = failitee
+                   CType(Väli(dialoog, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
                    Return True
                End Function
     End Function
@@ -126,7 +127,7 @@ Public Module Ui
     Public Function Teade(Optional ByVal vastus As DialogResult = DialogResult.OK) As Func(Of Form, Boolean)
         Return Function(f)
                    If Not f.GetType.Name = "MessageBoxForm" Then Return False
-                   Teated.Add(CStr(väli(f, f.GetType, "msgbox_text")))
+                   Teated.Add(CStr(Väli(f, f.GetType, "msgbox_text")))
                    f.DialogResult = vastus
                    Return True
                End Function

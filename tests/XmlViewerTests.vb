@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Xml.Xsl
 Imports System.Xml.XPath
 
@@ -37,13 +36,9 @@ Public Class XmlViewerTests
         d.tsBtnOpenXMLFile.PerformClick()
     End Sub
 
-    Private Shared Function väli(ByVal o As Object, ByVal nimi As String) As Object
-        Return o.GetType.GetField(nimi, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(o)
-    End Function
-
     ''' <summary>Brauserile antud leht (DocumentStream).</summary>
     Private Shared Function leht(ByVal d As belviTor.frmAnaXMLOutput) As String
-        Dim voog As Stream = CType(GetType(WebBrowser).GetField("data", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(d.wb), Stream)
+        Dim voog As Stream = CType(Ui.Väli(d.wb, GetType(WebBrowser), "data"), Stream)
         voog.Position = 0
         Return New StreamReader(voog).ReadToEnd
     End Function
@@ -51,9 +46,9 @@ Public Class XmlViewerTests
     ''' <summary>Päringu leht vormi enda teisenduse ja tingimustega, nagu btnSearch_Click selle teeb.</summary>
     Private Shared Function päringuLeht(ByVal d As belviTor.frmAnaXMLOutput, ByVal xml As String) As String
         Dim argumendid As New XsltArgumentList
-        argumendid.AddExtensionObject(belviTor.xmlSchemaFuncs.alScriptUri, New belviTor.ConditionHighlighter(CType(väli(d, "slTingimused"), SortedList)))
+        argumendid.AddExtensionObject(belviTor.xmlSchemaFuncs.alScriptUri, New belviTor.ConditionHighlighter(CType(Ui.Väli(d, d.GetType, "slTingimused"), SortedList)))
         Dim kirjutaja As New StringWriter
-        CType(väli(d, "XSLTQuery"), XslCompiledTransform).Transform(New XPathDocument(xml).CreateNavigator, argumendid, kirjutaja)
+        CType(Ui.Väli(d, d.GetType, "XSLTQuery"), XslCompiledTransform).Transform(New XPathDocument(xml).CreateNavigator, argumendid, kirjutaja)
         Return kirjutaja.ToString
     End Function
 
