@@ -611,6 +611,7 @@ LABELmg2:
             Dim myXmlWriter As Xml.XmlWriter
             myXmlWriter = Xml.XmlWriter.Create(strFailiKaust & "\" & strFailinimi.Substring(0, 4) & "_uus.xml", mySettings)
             xmlDok.Save(myXmlWriter)
+            myXmlWriter.Close()
         Next strFailitee
 
         ' Counts only grg elements that hold forms. The "###" and "000" placeholders are not

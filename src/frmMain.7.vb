@@ -774,6 +774,7 @@ skip:
             xw = XmlWriter.Create(strDir & "\" & strPath.Substring(0, 4) & "_uus.xml", xws)
 
             xmlDoc.Save(xw)
+            xw.Close()
 
         Next
 

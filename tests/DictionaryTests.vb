@@ -45,10 +45,14 @@ Public Class DictionaryTests
             "<mg><m>ana lüüs</m></mg><mg><m>banaani-</m></mg>" &
             "<mg><m>kala</m><grg><mv>olemas</mv></grg></mg>" &
             "</P></A>")
+        Dim esimene As String = Nothing
         Ui.Run(Sub()
                    Dim f = Ui.Peaaken()
                    Assert.Equal("OK...", käivita(f.MorfKirjeteLisamineToolStripMenuItem, fail, Ui.Teade())(0).Split(CChar(vbCr))(0))
+                   esimene = File.ReadAllText(Path.Combine(kaust, "vsl1_uus.xml"))
+                   Assert.Equal("OK...", käivita(f.MorfKirjeteLisamineToolStripMenuItem, fail, Ui.Teade())(0).Split(CChar(vbCr))(0))
                End Sub)
+        Assert.Equal(esimene, File.ReadAllText(Path.Combine(kaust, "vsl1_uus.xml")))
         Dim dok = loe(Path.Combine(kaust, "vsl1_uus.xml"))
         Assert.Equal("banaan|22|S", tekst(dok, "//z:mg[z:m = 'banaan']/z:grg/*"))
         Assert.Equal("grg", dok.SelectSingleNode("//*[local-name() = 's']").PreviousSibling.LocalName)
@@ -70,10 +74,14 @@ Public Class DictionaryTests
             "<mg><m>kalale</m><grp><mfp><mt>25</mt></mfp></grp></mg>" &
             "<mg><m>kala</m><grp><mfp><mkg><mk/><mkl>jääb</mkl></mkg><mt>01</mt></mfp></grp></mg>" &
             "</P></A>")
+        Dim esimene As String = Nothing
         Ui.Run(Sub()
                    Dim f = Ui.Peaaken()
                    käivita(f.MorfKirjeteLisamineEXToolStripMenuItem, fail, Ui.Teade())
+                   esimene = File.ReadAllText(Path.Combine(kaust, "ex_1_uus.xml"))
+                   Assert.Equal("OK...", käivita(f.MorfKirjeteLisamineEXToolStripMenuItem, fail, Ui.Teade())(0).Split(CChar(vbCr))(0))
                End Sub)
+        Assert.Equal(esimene, File.ReadAllText(Path.Combine(kaust, "ex_1_uus.xml")))
         Dim dok = loe(Path.Combine(kaust, "ex_1_uus.xml"))
         Assert.Equal("õpik õpik[u õpik[ut -, õpik[ute õpik[uid", tekst(dok, "//x:mg[x:m = 'õpik']/x:grp/x:mfp/x:mkg/x:mk"))
         Assert.Equal("2", tekst(dok, "//x:mg[x:m = 'õpik']/x:grp/@x:g"))
