@@ -77,7 +77,7 @@ Public Class DictionaryTests
         Dim esimene As String = Nothing
         Ui.Run(Sub()
                    Dim f = Ui.Peaaken()
-                   käivita(f.MorfKirjeteLisamineEXToolStripMenuItem, fail, Ui.Teade())
+                   Assert.Equal("OK...", käivita(f.MorfKirjeteLisamineEXToolStripMenuItem, fail, Ui.Teade())(0).Split(CChar(vbCr))(0))
                    esimene = File.ReadAllText(Path.Combine(kaust, "ex_1_uus.xml"))
                    Assert.Equal("OK...", käivita(f.MorfKirjeteLisamineEXToolStripMenuItem, fail, Ui.Teade())(0).Split(CChar(vbCr))(0))
                End Sub)
