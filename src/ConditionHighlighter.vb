@@ -30,12 +30,21 @@ Public Class ConditionHighlighter
             sXpath = sName & "/" & sXpath
         Loop Until xpn_move.LocalName = "dok"
         ' An empty pattern ("*", "=NULL" or a "§" predicate) highlights nothing.
+        ' The result is written into the page unescaped, so the node text is HTML-encoded and only
+        ' the spans are markup.
         If slTingimused.ContainsKey(sXpath) AndAlso CStr(slTingimused(sXpath)).Length > 0 Then
             ' Only capture group 1 is kept inside the span. For example, "(ma)" on "maja"
             ' gives "<span class='e0'>ma</span>ja".
-            Return Regex.Replace(xpn.Value, slTingimused(sXpath).ToString, "<span class='e0'>$1</span>")
+            Dim tulemus As String = String.Empty
+            Dim algus As Integer = 0
+            For Each vaste As Match In Regex.Matches(xpn.Value, slTingimused(sXpath).ToString)
+                tulemus &= System.Net.WebUtility.HtmlEncode(xpn.Value.Substring(algus, vaste.Index - algus)) _
+                    & "<span class='e0'>" & System.Net.WebUtility.HtmlEncode(vaste.Groups(1).Value) & "</span>"
+                algus = vaste.Index + vaste.Length
+            Next
+            Return tulemus & System.Net.WebUtility.HtmlEncode(xpn.Value.Substring(algus))
         Else
-            Return xpn.Value
+            Return System.Net.WebUtility.HtmlEncode(xpn.Value)
         End If
     End Function
 

@@ -160,12 +160,12 @@ Public Class frmAnaXMLOutput
                 temp_Parts_Array = phrase_String.Split("*"c)
                 phrase_String = String.Empty
 
-                ' Without symbols, non-letters may stand between any two letters, and each
-                ' *-separated part becomes one alternative. Example: "ma*ja" gives
+                ' Without symbols, non-letters may stand between any two letters, each character
+                ' is escaped, and each *-separated part becomes one alternative. Example: "ma*ja" gives
                 ' "(^(\W)*m(\W)*a|j(\W)*a(\W)*$)".
                 For ext_P_Loop = 0 To CShort(temp_Parts_Array.GetUpperBound(0))
                     For ext_Pts_Loop = 0 To CShort(temp_Parts_Array(ext_P_Loop).Length - 1)
-                        phrase_String = phrase_String & temp_Parts_Array(ext_P_Loop)(ext_Pts_Loop)
+                        phrase_String = phrase_String & System.Text.RegularExpressions.Regex.Escape(temp_Parts_Array(ext_P_Loop)(ext_Pts_Loop))
                         If ext_Pts_Loop < temp_Parts_Array(ext_P_Loop).Length - 1 Then
                             phrase_String = phrase_String & "(\W)*"
                         End If
@@ -213,8 +213,8 @@ Public Class frmAnaXMLOutput
         Dim variantideParent As String = CType(cbOutElement.SelectedItem, listControlData.list_Control_Data).Value
         ' seldElemId must lie below the chosen output unit. The part after the parent path and its
         ' "/" becomes the relative step. Example: "p:dok/p:P/p:L/p:S" under "p:dok/p:P/p:L" gives
-        ' "p:S".
-        If xmlSchemaFuncs.seldElemId.StartsWith(variantideParent) = True Then
+        ' "p:S". The unit itself, or an element above it, is a syntax error.
+        If xmlSchemaFuncs.seldElemId.StartsWith(variantideParent & "/") = True Then
             divPositions = xmlSchemaFuncs.seldElemId.Substring(variantideParent.Length + 1)
 
             If slTingimused.ContainsKey(xmlSchemaFuncs.seldElemId) = False Then
@@ -248,26 +248,27 @@ Public Class frmAnaXMLOutput
         Dim qryDok As XmlElement = CType(XSLTQueryDom.DocumentElement.SelectSingleNode(".//div[@id = 'divDok']/xsl:apply-templates", xmlSchemaFuncs.NamespaceManager), XmlElement)
         qryDok.SetAttribute("select", qryfilter)
 
-        ' Sea päringu XSLTi argumendid ja kompiileeri see
-        XSLTQuery = New XslCompiledTransform
-        XSLTQuery.Load(XSLTQueryDom)
-
-        strWriter = New StringWriter ' Päringu tulemuse XSLT DOM     
-
-        ' Viia otsitingimuste nimekiri XSLT'sse...
-        Dim srcDok As XPathDocument = New XPathDocument(xmlFail)    ' Analüüsi XPath-dokument
-        Dim srcNavig As XPathNavigator = srcDok.CreateNavigator     ' Analüüsi dokument
-
-        qry_arg = New XsltArgumentList()
-        ' XSLT'le kaasa anda otsingunimekiri
-        ' Päringu teostamine
-        Dim scrObj As Object = New ConditionHighlighter(slTingimused)
-        qry_arg.AddExtensionObject(xmlSchemaFuncs.alScriptUri, scrObj)
-
+        ' Sea päringu XSLTi argumendid ja kompiileeri see. A raw "§" predicate with a syntax error
+        ' fails here, so compiling is inside the Try too.
         Try
+            XSLTQuery = New XslCompiledTransform
+            XSLTQuery.Load(XSLTQueryDom)
+
+            strWriter = New StringWriter ' Päringu tulemuse XSLT DOM     
+
+            ' Viia otsitingimuste nimekiri XSLT'sse...
+            Dim srcDok As XPathDocument = New XPathDocument(xmlFail)    ' Analüüsi XPath-dokument
+            Dim srcNavig As XPathNavigator = srcDok.CreateNavigator     ' Analüüsi dokument
+
+            qry_arg = New XsltArgumentList()
+            ' XSLT'le kaasa anda otsingunimekiri
+            ' Päringu teostamine
+            Dim scrObj As Object = New ConditionHighlighter(slTingimused)
+            qry_arg.AddExtensionObject(xmlSchemaFuncs.alScriptUri, scrObj)
+
             XSLTQuery.Transform(srcNavig, qry_arg, strWriter)
         Catch xsltEx As XsltException
-            MsgBox(xsltEx.Message & vbCrLf & vbCrLf & xsltEx.InnerException.Message)
+            MsgBox(xsltEx.Message & vbCrLf & vbCrLf & xsltEx.InnerException?.Message)
             Exit Sub
         End Try
 
@@ -297,44 +298,49 @@ Public Class frmAnaXMLOutput
         Dim xMG As Integer = 0
         Dim mgUnclr As Integer = 0
         ' Elements are matched by Name, which includes any prefix, so only unprefixed dok, P, L, S
-        ' and mg are counted.
-        While xRead.Read
-            If xRead.Name = "dok" Then ' dok
-                If xRead.HasAttributes = True Then
-                    While xRead.MoveToNextAttribute
-                        If xRead.Name = "schemaVer" Then ' dok schemaVer attribuut
-                            xmlSchVer = xRead.Value
-                            Exit While
-                        End If
-                    End While
-                End If
-            ElseIf xRead.Name = "P" Then
-                If xRead.IsStartElement = True Then
-                    aparagh = aparagh + 1
-                End If
-            ElseIf xRead.Name = "L" Then
-                If xRead.IsStartElement Then
-                    xPars = xPars + 1
-                End If
-            ElseIf xRead.Name = "S" Then
-                If xRead.IsStartElement Then
-                    uhelSona = uhelSona + 1
-                ElseIf xRead.NodeType = XmlNodeType.EndElement Then
-                    ' xMG counts the mg children of the current S. A word closing with exactly one
-                    ' mg counts as unambiguous, and the count restarts for the next S.
-                    If xMG = 1 Then
-                        mgUnclr = mgUnclr + 1
+        ' and mg are counted. A file that is not well-formed XML is reported and not taken into use.
+        Try
+            While xRead.Read
+                If xRead.Name = "dok" Then ' dok
+                    If xRead.HasAttributes = True Then
+                        While xRead.MoveToNextAttribute
+                            If xRead.Name = "schemaVer" Then ' dok schemaVer attribuut
+                                xmlSchVer = xRead.Value
+                                Exit While
+                            End If
+                        End While
                     End If
-                    xMG = 0
+                ElseIf xRead.Name = "P" Then
+                    If xRead.IsStartElement = True Then
+                        aparagh = aparagh + 1
+                    End If
+                ElseIf xRead.Name = "L" Then
+                    If xRead.IsStartElement Then
+                        xPars = xPars + 1
+                    End If
+                ElseIf xRead.Name = "S" Then
+                    If xRead.IsStartElement Then
+                        uhelSona = uhelSona + 1
+                    ElseIf xRead.NodeType = XmlNodeType.EndElement Then
+                        ' xMG counts the mg children of the current S. A word closing with exactly one
+                        ' mg counts as unambiguous, and the count restarts for the next S.
+                        If xMG = 1 Then
+                            mgUnclr = mgUnclr + 1
+                        End If
+                        xMG = 0
+                    End If
+                ElseIf xRead.Name = "mg" Then
+                    If xRead.IsStartElement Then
+                        xMG = xMG + 1
+                    End If
                 End If
-            ElseIf xRead.Name = "mg" Then
-                If xRead.IsStartElement Then
-                    xMG = xMG + 1
-                End If
-            End If
-        End While
-
-        xRead.Close()
+            End While
+        Catch xmlEx As XmlException
+            MsgBox(xmlEx.Message, MsgBoxStyle.Critical, "Analüüsi XML väljund")
+            Exit Sub
+        Finally
+            xRead.Close()
+        End Try
 
         ' Without a schemaVer attribute the file is not taken into use and xmlFail keeps its
         ' earlier value.
@@ -347,7 +353,9 @@ Public Class frmAnaXMLOutput
         Dim theSchema As String = "xmlOut_v" & xmlSchVer & ".xsd"
         Dim dokSchema As XmlSchema
 
-        dokSchema = XmlSchema.Read(New XmlTextReader("xsd\" & theSchema), Nothing)
+        Using xsdRead As New XmlTextReader("xsd\" & theSchema)
+            dokSchema = XmlSchema.Read(xsdRead, Nothing)
+        End Using
 
         Dim objElem As XmlSchemaElement
         Dim objSchSet As XmlSchemaSet = New XmlSchemaSet

@@ -206,7 +206,8 @@ Module xmlSchemaFuncs
     Private Sub showAllChildElems(ByVal schElem As XmlSchemaElement, ByVal fullPath As String, _
         ByVal depth As Short)
 
-        Dim sParentPath As String = schElem.QualifiedName.Name
+        ' The prefixed names on the path so far, each between "/", such as "/m:dok/m:P/".
+        Dim sParentPath As String = "/" & fullPath & "/"
         Dim elemTip As XmlSchemaComplexType = CType(schElem.ElementSchemaType, XmlSchemaComplexType)
         Dim elemSeq As XmlSchemaSequence = elemTip.ContentTypeParticle
         Dim elemSeqItem As XmlSchemaObject
@@ -290,9 +291,11 @@ Module xmlSchemaFuncs
                             If sAtrvNameProp = default_query Then setSeldItem(sDocuProp, sAtrvSeldProp)
                         End While
                     End If
+                    ' An element already on the path is listed but not walked again, so an element
+                    ' that contains itself, directly or through another one, ends the recursion.
                     If CInt(elemItemTip.ContentType) > 1 _
                     AndAlso elemItemTip.ContentTypeParticle.GetType Is GetType(XmlSchemaSequence) _
-                    AndAlso objMenuItemProp <> sParentPath Then _
+                    AndAlso sParentPath.IndexOf("/" & objMenuItemProp & "/") < 0 Then _
                         showAllChildElems(elem, sNameProp, CShort(depth + 1))
                 End If
             ElseIf elemSeqItem.GetType Is GetType(XmlSchemaAny) Then

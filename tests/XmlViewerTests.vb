@@ -57,13 +57,37 @@ Public Class XmlViewerTests
         Dim kaust As String = Ui.Kaust()
         Dim skeemita As String = Path.Combine(kaust, "skeemita.xml")
         File.WriteAllText(skeemita, "<dok xmlns=""" & belviTor.xmlSchemaFuncs.schemaUri & """><P/></dok>")
+        Dim vigane As String = Path.Combine(kaust, "vigane.xml")
+        File.WriteAllText(vigane, "pole XML")
+        ' P sisaldab L-i, mis sisaldab jälle P-d
+        Dim ringiga As String = Path.Combine(kaust, "ringiga.xml")
+        File.WriteAllText(ringiga, "<dok xmlns=""" & belviTor.xmlSchemaFuncs.schemaUri & """ schemaVer=""9""><P/></dok>")
+        Dim ringSkeem As String = Path.Combine("xsd", "xmlOut_v9.xsd")
+        File.WriteAllText(ringSkeem, "<xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema"" xmlns=""" & belviTor.xmlSchemaFuncs.schemaUri &
+            """ targetNamespace=""" & belviTor.xmlSchemaFuncs.schemaUri & """ elementFormDefault=""qualified"">" &
+            "<xs:element name=""dok""><xs:complexType><xs:sequence><xs:element ref=""P""/></xs:sequence><xs:attribute name=""schemaVer""/></xs:complexType></xs:element>" &
+            "<xs:element name=""P""><xs:complexType><xs:sequence><xs:element name=""L""><xs:complexType><xs:sequence>" &
+            "<xs:element ref=""P"" minOccurs=""0""/></xs:sequence></xs:complexType></xs:element></xs:sequence></xs:complexType></xs:element></xs:schema>")
         Ui.Run(Sub()
                    Dim f = Ui.Peaaken()
                    Dim xml As String = xmlFail(f, kaust)
                    vaatur(f, Sub(d)
+                                 Ui.Vasta(Ui.Fail(f.OpenDialog, vigane), Ui.Teade())
+                                 d.tsBtnOpenXMLFile.PerformClick()
+                                 Assert.StartsWith("Data at the root level is invalid.", Ui.Teated.Last)
+                                 File.Delete(vigane)
+
                                  ava(d, skeemita)
                                  Assert.False(d.cbOutElement.Enabled)
                                  Assert.Equal(0, d.cmsElemsMenu.Items.Count)
+
+                                 Try
+                                     ava(d, ringiga)
+                                 Finally
+                                     File.Delete(ringSkeem)
+                                 End Try
+                                 Assert.Equal(4, d.cmsElemsMenu.Items.Count)
+                                 Assert.Equal("m:dok/m:P/m:L/m:P", d.cmsElemsMenu.Items(3).ToolTipText)
 
                                  ava(d, xml)
                                  Assert.Equal(String.Format("XML: 2 lõiku; 3 lauset; 8 sõna, neist {0:P0} üheselt analüüsitud.", 0.5), d.slInfo.Text)
@@ -119,6 +143,54 @@ Public Class XmlViewerTests
                                  leitud = päringuLeht(d, xml)
                                  Assert.Equal(2, leitud.Split(New String() {"<p>"}, StringSplitOptions.None).Length - 1)
                                  Assert.DoesNotContain("e0'", leitud)
+
+                                 ' Väljundüksus ise ei saa olla otsitav element.
+                                 d.cbOutElement.SelectedIndex = 1
+                                 Ui.Tõsta(d.cmsElemsMenu, "ItemClicked", New ToolStripItemClickedEventArgs(d.cmsElemsMenu.Items(2)))
+                                 Ui.Vasta(Ui.Teade())
+                                 d.btnSearch.PerformClick()
+                                 Assert.Equal("Eksitus ...", Ui.Teated.Last)
+                                 Ui.Tõsta(d.cmsElemsMenu, "ItemClicked", New ToolStripItemClickedEventArgs(d.cmsElemsMenu.Items(5)))
+
+                                 ' Vigane päring: kompileerimise ja teisenduse viga tuleb teatena.
+                                 d.tbValue.Text = "§. =="
+                                 Ui.Vasta(Ui.Teade())
+                                 d.btnSearch.PerformClick()
+                                 Assert.StartsWith("Unexpected token", Ui.Teated.Last)
+                                 d.tbValue.Text = "§scr:puudub(.)"
+                                 Ui.Vasta(Ui.Teade())
+                                 d.btnSearch.PerformClick()
+                                 Assert.Contains("puudub", Ui.Teated.Last)
+
+                                 ' Märgid lähevad esiletõstu mustrisse otsitavate märkidena.
+                                 d.tbValue.Text = "kala+"
+                                 Ui.Teated.Clear()
+                                 Ui.Vasta(Ui.Teade(DialogResult.Yes), Ui.Teade())
+                                 d.btnSearch.PerformClick()
+                                 Assert.Equal(1, Ui.Teated.Count)
+                                 Assert.Contains("m:m - (^(\W)*k(\W)*a(\W)*l(\W)*a(\W)*\+(\W)*$)", d.tbXPath.Text)
+                             End Sub)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Otsing_TekstiMärgidJäävadTekstiks()
+        Dim kaust As String = Ui.Kaust()
+        Dim xml As String = Path.Combine(kaust, "märgid.xml")
+        File.WriteAllText(xml, "<dok xmlns=""" & belviTor.xmlSchemaFuncs.schemaUri & """ schemaVer=""1.0""><P><L><S><mg><m>a&amp;b</m></mg>" &
+                          "<t>&lt;i&gt;x </t></S></L></P></dok>")
+        Ui.Run(Sub()
+                   Dim f = Ui.Peaaken()
+                   vaatur(f, Sub(d)
+                                 ava(d, xml)
+                                 d.tbValue.Text = "*"
+                                 d.btnSearch.PerformClick()
+                                 Dim leitud As String = päringuLeht(d, xml)
+                                 Assert.Contains("&lt;i&gt;x <span class=""mg"">[a&amp;b]", leitud)
+                                 d.tbValue.Text = "a&b"
+                                 d.chkUseSymbols.Checked = True
+                                 d.btnSearch.PerformClick()
+                                 Assert.Contains("[<span class='e0'>a&amp;b</span>]", päringuLeht(d, xml))
                              End Sub)
                End Sub)
     End Sub
