@@ -29,8 +29,9 @@ Public Class frmErandid
             ' from the file.
             If lastRead.Length > 0 AndAlso Not lastRead.StartsWith(";") Then
                 ' Field 0 is the word and field 1 its type; any further field on the line marks
-                ' the word as having rules.
+                ' the word as having rules. A line with only the word gives it an empty type.
                 sqnaSisu = System.Text.RegularExpressions.Regex.Split(lastRead, "\s+")
+                If sqnaSisu.Length = 1 Then sqnaSisu = New String() {sqnaSisu(0), String.Empty}
                 ' Repeated lines for one word are merged into a single entry rather than making
                 ' duplicate keys.
                 If erandid.ContainsKey(sqnaSisu(0)) Then

@@ -173,6 +173,8 @@ Partial Module EstonianMorphology
         If File.Exists("typedet.exc") Then
             For Each rida As String In andmeread("typedet.exc", Encoding.Default)
                 Dim v() As String = System.Text.RegularExpressions.Regex.Split(rida, "\s+")
+                ' ainult sõnaga rida (tühi tüüp) ei lisa tüüpe
+                If v.Length < 2 Then Continue For
                 If Not erandid.ContainsKey(v(0)) Then erandid.Add(v(0), New List(Of String))
                 For Each tüübid As String In v(1).Split("|"c)
                     If Not erandid(v(0)).Contains(tüübid) Then erandid(v(0)).Add(tüübid)

@@ -132,9 +132,11 @@ Public Class ErandidTests
 
     <Fact>
     Public Sub Välju_JätabFailiSamaks()
+        ' Ainult sõnaga rida annab tühja tüübiga erandi.
+        File.AppendAllText("typedet.exc", "tühi" & vbCrLf)
         Dim enne As String = File.ReadAllText("typedet.exc")
         Dim r As String() = Ui.UuesDomeenis(AddressOf loobu)
-        Assert.Equal(New String() {"ilus 02_A|03_A,raud 23_S+", "ei"}, r)
+        Assert.Equal(New String() {"ilus 02_A|03_A,raud 23_S+,tühi ", "ei"}, r)
         Assert.Equal(enne, File.ReadAllText("typedet.exc"))
     End Sub
 
