@@ -9,6 +9,8 @@ Public Class frmDlgGetEncoding
     ''' it.
     ''' </summary>
     Dim baidid(10240) As Byte
+    ' How many bytes of baidid the file filled; only these are decoded.
+    Dim loetud As Integer
     Dim fileName As String
     Dim cpNr As Integer
 
@@ -65,19 +67,19 @@ Public Class frmDlgGetEncoding
         Dim text As String
         Dim fs As FileStream
         fs = New FileStream(fileName, FileMode.Open, FileAccess.Read)
-        fs.Read(baidid, 0, baidid.Length - 1)
+        loetud = fs.Read(baidid, 0, baidid.Length - 1)
         fs.Close()
         ' Set here so propCPNr holds the default entry if the selection never changes.
         cpNr = Integer.Parse(CType(cbEncodings.SelectedItem, list_Control_Data).Value)
         e1 = Encoding.GetEncoding(cpNr)
-        text = e1.GetString(baidid)
+        text = e1.GetString(baidid, 0, loetud)
         tbTekst.Text = text
     End Sub
 
     Private Sub cbEncodings_SelectedValueChanged(sender As Object, e As System.EventArgs) Handles cbEncodings.SelectedValueChanged
         cpNr = Integer.Parse(CType(cbEncodings.SelectedItem, list_Control_Data).Value)
         Dim e1 As Encoding = Encoding.GetEncoding(cpNr)
-        Dim text As String = e1.GetString(baidid)
+        Dim text As String = e1.GetString(baidid, 0, loetud)
         tbTekst.Text = text
     End Sub
 End Class
