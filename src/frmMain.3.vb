@@ -106,7 +106,7 @@ Partial Public Class frmMain
                     If (s = "Rpl") Then Exit For
                     sarn = sarn.Substring(sarn.IndexOf(vbTab) + 1)
                     sarn = sarn.Substring(0, sarn.IndexOf("(")).Trim
-                    If (liikuv.IndexOf("; " & sarn & "; ") < 0) Or (sarn = sqnaOld) = False Then
+                    If (liikuv.IndexOf("; " & sarn & "; ") < 0) AndAlso (sarn = sqnaOld) = False Then
                         If (sarn = "#") Then sarn = "-"
                         liikuv &= sarn & "; "
                     End If
@@ -498,120 +498,124 @@ Partial Public Class frmMain
         Me.Enabled = False
 
         Dim srfOUT As New StreamWriter(outFile, False, System.Text.Encoding.UTF8)
-
-        If (liides = True) Then
-            txtTulemus.Text = "Väljundi leiate failist """ & outFile & """" & vbCrLf
-            txtTulemus.Refresh()
-        End If
-
-        Dim analüüsiVastusCP As Encoding = System.Text.Encoding.GetEncoding(encCPNr)
-
-        Dim srfIN As New StreamReader(inFile, analüüsiVastusCP, True)
-        srfIN.Peek()
-
-        Dim sqnaOLD As String
-        Dim liikuvFailiPositsioon As Int64 = -1
-        Dim kolon As Int64 = -1
+        ' The files are closed and the form enabled again even when the run fails.
+        Dim srfIN As StreamReader = Nothing
         Dim tsp As TimeSpan
-        Dim sqna As String
-        Dim ii As Int64
-
-        ii = 0
-        sqna = String.Empty
-
-        Dim valjaMinemata As Boolean = False
-        Dim analüüsiKood As String
         Dim eri_sõnad As Int64 = 0
         Dim tähtedekoond As Int64 = 0
-
-        Dim fil As New IO.FileInfo(inFile)
-        Dim txtMaxLen As Int64 = fil.Length()
-
-        ProgressBar.Value = ProgressBar.Minimum
-
-        Dim analüüsiLubaSümbolid As Short
-        Dim analüüsiAlusTagastus As String
-        Dim KordusSLst As SortedList
         Dim analüü_v_s As SortedList
+        Try
 
-        analüüsiLubaSümbolid = 4096
-        analüüsiAlusTagastus = New String(vbNullChar, analüüsiLubaSümbolid)
-        analüü_v_s = New SortedList
+            If (liides = True) Then
+                txtTulemus.Text = "Väljundi leiate failist """ & outFile & """" & vbCrLf
+                txtTulemus.Refresh()
+            End If
 
-        While Not srfIN.EndOfStream
-            sqnaOLD = srfIN.ReadLine().Trim
-            sqnaOLD = Regex.Replace(sqnaOLD, "\s+", " ").Trim
-            valjaMinemata = False
-            liikuvFailiPositsioon += sqnaOLD.Length
+            Dim analüüsiVastusCP As Encoding = System.Text.Encoding.GetEncoding(encCPNr)
 
-            If (liides = True) Then ProgressBar.Value = CInt(100 * liikuvFailiPositsioon / txtMaxLen)
+            srfIN = New StreamReader(inFile, analüüsiVastusCP, True)
+            srfIN.Peek()
 
-            While True
-                ii = sqnaOLD.IndexOf(" ", Integer.Parse(kolon + 1))
-                If (ii = -1) Then
-                    sqna = sqnaOLD.Substring(kolon + 1)
-                    valjaMinemata = True
-                Else
-                    sqna = sqnaOLD.Substring(kolon + 1, ii - kolon - 1)
-                End If
-                If (sqna.Length > 0) Then
-                    eri_sõnad += 1
-                    tähtedekoond += sqna.Length
+            Dim sqnaOLD As String
+            Dim liikuvFailiPositsioon As Int64 = -1
+            Dim kolon As Int64 = -1
+            Dim sqna As String
+            Dim ii As Int64
 
-                    Mid(analüüsiAlusTagastus, 1) = sqna
-                    Mid(analüüsiAlusTagastus, sqna.Length + 1, 1) = vbNullChar
+            ii = 0
+            sqna = String.Empty
 
-                    KordusSLst = New SortedList
+            Dim valjaMinemata As Boolean = False
+            Dim analüüsiKood As String
 
-                    Try
-                        analyys(analüüsiAlusTagastus, analüüsiLubaSümbolid - 1)
-                        analüüsiKood = Trim0(analüüsiAlusTagastus).Trim()
-                        For Each väljundSõne As String In analüüsiKood.Split(vbCr)
-                            If (KordusSLst.ContainsKey(väljundSõne)) Then 'No duplicates !
-                                If (analüü_v_s.ContainsKey(sqna) = False) Then
-                                    analüü_v_s.Add(sqna, 1)
+            Dim fil As New IO.FileInfo(inFile)
+            Dim txtMaxLen As Int64 = fil.Length()
+
+            ProgressBar.Value = ProgressBar.Minimum
+
+            Dim analüüsiLubaSümbolid As Short
+            Dim analüüsiAlusTagastus As String
+            Dim KordusSLst As SortedList
+
+            analüüsiLubaSümbolid = 4096
+            analüüsiAlusTagastus = New String(vbNullChar, analüüsiLubaSümbolid)
+            analüü_v_s = New SortedList
+
+            While Not srfIN.EndOfStream
+                sqnaOLD = srfIN.ReadLine().Trim
+                sqnaOLD = Regex.Replace(sqnaOLD, "\s+", " ").Trim
+                valjaMinemata = False
+                liikuvFailiPositsioon += sqnaOLD.Length
+
+                If (liides = True) Then ProgressBar.Value = CInt(100 * liikuvFailiPositsioon / txtMaxLen)
+
+                While True
+                    ii = sqnaOLD.IndexOf(" ", Integer.Parse(kolon + 1))
+                    If (ii = -1) Then
+                        sqna = sqnaOLD.Substring(kolon + 1)
+                        valjaMinemata = True
+                    Else
+                        sqna = sqnaOLD.Substring(kolon + 1, ii - kolon - 1)
+                    End If
+                    If (sqna.Length > 0) Then
+                        eri_sõnad += 1
+                        tähtedekoond += sqna.Length
+
+                        Mid(analüüsiAlusTagastus, 1) = sqna
+                        Mid(analüüsiAlusTagastus, sqna.Length + 1, 1) = vbNullChar
+
+                        KordusSLst = New SortedList
+
+                        Try
+                            analyys(analüüsiAlusTagastus, analüüsiLubaSümbolid - 1)
+                            analüüsiKood = Trim0(analüüsiAlusTagastus).Trim()
+                            For Each väljundSõne As String In analüüsiKood.Split(vbCr)
+                                If (KordusSLst.ContainsKey(väljundSõne)) Then 'No duplicates !
+                                    If (analüü_v_s.ContainsKey(sqna) = False) Then
+                                        analüü_v_s.Add(sqna, 1)
+                                    End If
+                                Else
+                                    KordusSLst.Add(väljundSõne, 1)
                                 End If
-                            Else
-                                KordusSLst.Add(väljundSõne, 1)
+
+                            Next
+                        Catch ex As SEHException
+                            Dim sAna_Error As String = New String(vbNullChar, analüüsiLubaSümbolid)
+
+                            getExceptionData(sAna_Error)
+
+                            If (liides = True) Then
+                                txtTulemus.Text &= vbCrLf & "Analüüsi võimetus: '" & sqna & "'; " & ex.GetType().Name & ": " & ex.Message & ", data='" & Trim0(sAna_Error) & "'"
                             End If
+                            analüüsiKood = "Analüüsi võimetus: '" & sqna & "'"
+                            ana_reset()
+                        Catch ex As Exception
+                            If (liides = True) Then
+                                txtTulemus.Text &= vbCrLf & "Analüüsi võimetus: '" & sqna & "'; " & ex.GetType().Name & ": " & ex.Message
+                            End If
+                            analüüsiKood = "Analüüsi võimetus: '" & sqna & "'"
+                        End Try
 
-                        Next
-                    Catch ex As SEHException
-                        Dim sAna_Error As String = New String(vbNullChar, analüüsiLubaSümbolid)
+                        srfOUT.WriteLine("#:) ")
+                        srfOUT.WriteLine(sqna)
+                        srfOUT.WriteLine(analüüsiKood & vbCrLf)
 
-                        getExceptionData(sAna_Error)
+                        kolon = ii
+                    End If
+                    If valjaMinemata = True Then Exit While
 
-                        If (liides = True) Then
-                            txtTulemus.Text &= vbCrLf & "Analüüsi võimetus: '" & sqna & "'; " & ex.GetType().Name & ": " & ex.Message & ", data='" & Trim0(sAna_Error) & "'"
-                        End If
-                        analüüsiKood = "Analüüsi võimetus: '" & sqna & "'"
-                        ana_reset()
-                    Catch ex As Exception
-                        If (liides = True) Then
-                            txtTulemus.Text &= vbCrLf & "Analüüsi võimetus: '" & sqna & "'; " & ex.GetType().Name & ": " & ex.Message
-                        End If
-                        analüüsiKood = "Analüüsi võimetus: '" & sqna & "'"
-                    End Try
-
-                    srfOUT.WriteLine("#:) ")
-                    srfOUT.WriteLine(sqna)
-                    srfOUT.WriteLine(analüüsiKood & vbCrLf)
-
-                    kolon = ii
-                End If
-                If valjaMinemata = True Then Exit While
-
+                End While
             End While
-        End While
 
-        srfOUT.Close()
-        srfIN.Close()
+            If (liides = True) Then
+                ProgressBar.Value = ProgressBar.Maximum
+            End If
+        Finally
+            srfOUT.Close()
+            If srfIN IsNot Nothing Then srfIN.Close()
 
-        If (liides = True) Then
-            ProgressBar.Value = ProgressBar.Maximum
-        End If
-
-        Me.Enabled = True
+            Me.Enabled = True
+        End Try
 
 
         tsp = Now.Subtract(tm)

@@ -39,7 +39,7 @@ Partial Public Class frmMain
         Dim stj As Integer ' sõnavormi tükkide sisemine järjekorranumber (index)
         Dim stPikkus As Short
         Dim vLsiNimi As String
-        Dim sfReader As StreamReader
+        Dim sfReader As StreamReader = Nothing
         Dim lstPikkus As Integer
         Dim lstLugeda As Integer
         Dim nUlt As TimeSpan
@@ -54,258 +54,261 @@ Partial Public Class frmMain
         Dim vormiPikkusSumma As Integer
         vormiPikkusSumma = 0
 
-        Dim chkStr As New IO.FileInfo(inFile) ' failistik otse välja pikkus
-        dgsFileSize = chkStr.Length
-        ' 1073741824 bytes is 1 GiB. ReadToEnd loads the whole file into one string, so larger
-        ' files are refused before the file is opened.
-        If dgsFileSize > 1073741824 Then '' 1 M = 1048576   1 G = 1073741824
-            ' Teeme MsgBox hoiatuse ja ei tee midagi -
-            MsgBox("Fail liiga suur, tükelda ( < 1 GB) osadeks!", MsgBoxStyle.Critical, "Teksti XML-väljund")
-            Enabled = True
-            Exit Sub
-        End If
+        ' The files are closed and the form enabled again even when the run fails.
+        Dim otXML As Xml.XmlTextWriter = Nothing
+        Try
+            Dim chkStr As New IO.FileInfo(inFile) ' failistik otse välja pikkus
+            dgsFileSize = chkStr.Length
+            ' 1073741824 bytes is 1 GiB. ReadToEnd loads the whole file into one string, so larger
+            ' files are refused before the file is opened.
+            If dgsFileSize > 1073741824 Then '' 1 M = 1048576   1 G = 1073741824
+                ' Teeme MsgBox hoiatuse ja ei tee midagi -
+                MsgBox("Fail liiga suur, tükelda ( < 1 GB) osadeks!", MsgBoxStyle.Critical, "Teksti XML-väljund")
+                Enabled = True
+                Exit Sub
+            End If
 
-        encMy = Encoding.GetEncoding(encCPNr)
+            encMy = Encoding.GetEncoding(encCPNr)
 
-        ' With byte order mark detection on, a byte order mark in the file overrides encCPNr.
-        sfReader = New StreamReader(inFile, encMy, True)
+            ' With byte order mark detection on, a byte order mark in the file overrides encCPNr.
+            sfReader = New StreamReader(inFile, encMy, True)
 
-        Dim otXML As New Xml.XmlTextWriter(outFile, Encoding.UTF8)
-        With otXML
-            .Formatting = Xml.Formatting.Indented
+            otXML = New Xml.XmlTextWriter(outFile, Encoding.UTF8)
+            With otXML
+                .Formatting = Xml.Formatting.Indented
 
-            .WriteStartDocument()
-            .WriteStartElement("dok")
-            .WriteAttributeString("xmlns", xmlSchemaFuncs.schemaUri)
-            .WriteAttributeString("xml:space", "preserve")
-            ' CInt(True) is -1 in Visual Basic, so Math.Abs turns each checkbox into "1" or "0".
-            .WriteAttributeString("tuletusega", Math.Abs(CInt(chkTuletusega.Checked)))
-            .WriteAttributeString("liitsqnaga", Math.Abs(CInt(_chkWithCompounds.Checked)))
-            .WriteAttributeString("sqnastikuga", Math.Abs(CInt(chkSqnastikuga.Checked)))
-            ' vkKujuIndex is 0 to 3, and getMyData maps these values to the four vk form radio
-            ' buttons.
-            .WriteAttributeString("vkkuju", EstonianMorphology.vkKujuIndex) ' indexist
-            .WriteAttributeString("schemaVer", "1.0")
+                .WriteStartDocument()
+                .WriteStartElement("dok")
+                .WriteAttributeString("xmlns", xmlSchemaFuncs.schemaUri)
+                .WriteAttributeString("xml:space", "preserve")
+                ' CInt(True) is -1 in Visual Basic, so Math.Abs turns each checkbox into "1" or "0".
+                .WriteAttributeString("tuletusega", Math.Abs(CInt(chkTuletusega.Checked)))
+                .WriteAttributeString("liitsqnaga", Math.Abs(CInt(_chkWithCompounds.Checked)))
+                .WriteAttributeString("sqnastikuga", Math.Abs(CInt(chkSqnastikuga.Checked)))
+                ' vkKujuIndex is 0 to 3, and getMyData maps these values to the four vk form radio
+                ' buttons.
+                .WriteAttributeString("vkkuju", EstonianMorphology.vkKujuIndex) ' indexist
+                .WriteAttributeString("schemaVer", "1.0")
 
-            ' Vajalikud esilekutsuda
-            stPikkus = 4096
-            ExcVorm = New String(vbNullChar, stPikkus)
+                ' Vajalikud esilekutsuda
+                stPikkus = 4096
+                ExcVorm = New String(vbNullChar, stPikkus)
 
-            allPars = sfReader.ReadToEnd()
-            ' Runs of CRLF become one, so blank lines give no empty paragraphs. Text with LF-only
-            ' line endings is not split and becomes a single paragraph.
-            allPars = System.Text.RegularExpressions.Regex.Replace(allPars, "(?:\r\n)+", vbCrLf)
-            srts = New SortedList
-            lstPikkus = allPars.Length
-            lstLugeda = 0
+                allPars = sfReader.ReadToEnd()
+                ' Runs of CRLF become one, so blank lines give no empty paragraphs. Text with LF-only
+                ' line endings is not split and becomes a single paragraph.
+                allPars = System.Text.RegularExpressions.Regex.Replace(allPars, "(?:\r\n)+", vbCrLf)
+                srts = New SortedList
+                lstPikkus = allPars.Length
+                lstLugeda = 0
 
-            ProgressBar.Value = ProgressBar.Minimum
+                ProgressBar.Value = ProgressBar.Minimum
 
-            lgNr = 0
-            nUrind = 0
-            stj = 0
+                lgNr = 0
+                nUrind = 0
+                stj = 0
 
-            Dim jrgmise As Boolean
-            jrgmise = False
+                Dim jrgmise As Boolean
+                jrgmise = False
 
-            Dim valtud As SortedList
+                Dim valtud As SortedList
 
-            For Each lnTeksti In System.Text.RegularExpressions.Regex.Split(allPars, vbCrLf)
-                If lnTeksti.Trim.Length > 0 Then
-                    .WriteStartElement("P")
-                    lgNr += 1 '' loomulikult <P>
-                    ' lnTeksti = tühikutest ja tabulaatoritest puhastada
-                    lnTeksti = System.Text.RegularExpressions.Regex.Replace(lnTeksti, "\s+", " ")
+                For Each lnTeksti In System.Text.RegularExpressions.Regex.Split(allPars, vbCrLf)
+                    If lnTeksti.Trim.Length > 0 Then
+                        .WriteStartElement("P")
+                        lgNr += 1 '' loomulikult <P>
+                        ' lnTeksti = tühikutest ja tabulaatoritest puhastada
+                        lnTeksti = System.Text.RegularExpressions.Regex.Replace(lnTeksti, "\s+", " ")
 
-                    ' jagame lause tükkideks märkide järgi, veidi soengut märkides
-                    lsTkid = System.Text.RegularExpressions.Regex.Split(lnTeksti, "([\.\!\?]\s)")
+                        ' jagame lause tükkideks märkide järgi, veidi soengut märkides
+                        lsTkid = System.Text.RegularExpressions.Regex.Split(lnTeksti, "([\.\!\?]\s)")
 
-                    ' siin ainult lause sisu, iga tükk suunatakse analüsaatorisse juba
-                    For slJ2rg = 0 To lsTkid.GetUpperBound(0) Step 2
-                        vLsiNimi = String.Empty
-                        If lsTkid(slJ2rg).Length > 0 Then
-                            ' If the previous piece set jrgmise True, its <L> is still open and
-                            ' this piece continues the same sentence.
-                            If Not jrgmise Then
-                                .WriteStartElement("L")
-                                nUrind += 1
-                            End If
-
-                            vLsiNimi = lsTkid(slJ2rg)
-
-                            ' liigendame trükimärgi (kui on) lauses
-                            If slJ2rg < lsTkid.GetUpperBound(0) Then
-                                vLsiNimi += lsTkid(slJ2rg + 1)
-                            End If
-                            lstLugeda += vLsiNimi.Length
-                            ' Both counts are characters, but lstLugeda counts pieces after
-                            ' whitespace was collapsed, so the bar can stop short of full; it is
-                            ' set full after the loop.
-                            ProgressBar.Value = 100.0 * lstLugeda / lstPikkus
-
-                            ' sõnavormi selekteerimine (splitimisega) - sõna võib olla taga või ees teiste märkidega
-                            ' (tavaliselt trükimärkidega) - ei tunne igat võimalikku diakriitikaga sümbolit
-                            Dim sv_s() As String
-                            sv_s = System.Text.RegularExpressions.Regex.Split(vLsiNimi, "(\s)")
-
-                            ' iga sõnavormi analüüsitud väljundi parsimine vahi lõikes
-                            Dim sonvorm, sv As String
-                            For eOttu = 0 To sv_s.GetUpperBound(0) Step 2
-                                sonvorm = String.Empty
-                                sv = String.Empty
-                                If sv_s(eOttu).Length > 0 Then
-                                    sonvorm = sv_s(eOttu)
-                                    ' Only letters go into sv, so "(Tere," is analysed as "Tere".
-                                    ' A token with no letters, such as a number, still gets an <S>
-                                    ' holding only <t>.
-                                    For slE2lik = 0 To CShort(sonvorm.Length - 1)
-                                        If Char.IsLetter(sonvorm(CInt(slE2lik))) Then
-                                            sv += sonvorm(CInt(slE2lik))
-                                        End If
-                                    Next
-                                    ' trükimärgi liimine sõnavormi külge - trükimärgid jäävad lauses sõnadest eraldi
-                                    If eOttu < sv_s.GetUpperBound(0) Then
-                                        ' The following space is kept in sonvorm, so <t> under
-                                        ' xml:space="preserve" reproduces the spacing of the
-                                        ' collapsed line.
-                                        sonvorm += sv_s(eOttu + 1)
-                                    End If
-
-                                    .WriteStartElement("S")
-                                    stj += 1
-
-                                    If sv.Length > 0 Then ' on sõnavorm
-                                        vormideArv += 1
-                                        vormiPikkusSumma += sv.Length
-
-                                        ' This overwrites only the start of the reused buffer and
-                                        ' puts a null after the word, so leftover text from the
-                                        ' previous call ends there. The last slot stays free
-                                        ' because analyys is given stPikkus - 1.
-                                        Mid$(ExcVorm, 1) = sv
-                                        Mid$(ExcVorm, sv.Length + 1, 1) = vbNullChar
-                                        valtud = New SortedList
-                                        Try
-                                            EstonianMorphology.analyys(ExcVorm, stPikkus - 1)
-                                            ExcLgTüüp = EstonianMorphology.Trim0(ExcVorm).Trim
-
-                                            ' The analysis comes back as lines separated by CR.
-                                            ' valtud is new for each word, so a repeated line is
-                                            ' written once and the word is listed in srts for the
-                                            ' final report.
-                                            For Each lRead As String In _
-                                                    ExcLgTüüp.Split(New [Char]() {Chr(13)})
-                                                If valtud.ContainsKey(lRead) Then ' kontroll identsete kohta, s.t. sama morfoloogiaga, aga erinev alg- ja lõpptrükimärgiga
-                                                    '' pool sõnavorme on identsed, poolel ainult märgid on erinevad (erisuste lisamine, sellest polegi morfoloogilist infot vaja)
-                                                    '' mark only once
-                                                    If Not srts.ContainsKey(sv) Then
-                                                        srts.Add(sv, 1)
-                                                    End If
-                                                Else
-                                                    valtud.Add(lRead, 1)
-                                                    ' kuna on leitud omaette eri vormid, siis suruda need outXML-sse >>>> write XML
-                                                    lRead = Regex.Replace(lRead, "\s+", " ").Trim
-                                                    ' Lines starting with "#" produce no <mg>. A line
-                                                    ' starting with "###" ends this word's analysis
-                                                    ' through Exit Try, skipping any later lines.
-                                                    If Not lRead.StartsWith("#") Then
-
-                                                        .WriteStartElement("mg")
-                                                        Dim lVorm() As String
-                                                        ' A line needs at least five space-separated fields,
-                                                        ' the fifth containing an underscore; fields 2, 3
-                                                        ' and 4 each lose their first character. A shorter
-                                                        ' line throws, and the general Catch then ends this
-                                                        ' word.
-                                                        lVorm = lRead.Split(New [Char]() {Chr(32)})
-
-                                                        ' panen terviku sees
-                                                        .WriteElementString("m", lVorm(3).Substring(1))
-
-                                                        ' vormigrammatiline info
-                                                        .WriteStartElement("grg")
-                                                        .WriteElementString("vk", lVorm(2).Substring(1))
-                                                        Dim lgTüüp() As String
-                                                        ' After dropping the first character, the part
-                                                        ' before "_" is the muuttüüp and the part after it
-                                                        ' is the sõnaliik, although sl is written first.
-                                                        lgTüüp = lVorm(4).Substring(1).Split(New [Char]() {Chr(&H5F)})
-                                                        ' sõnaliik
-                                                        .WriteElementString("sl", lgTüüp(1))
-                                                        ' muuttüüp
-                                                        .WriteElementString("mt", lgTüüp(0))
-
-                                                        .WriteEndElement() ' </grg>
-                                                        .WriteEndElement() ' </mg>
-                                                    ElseIf lRead.StartsWith("###") Then
-                                                        Exit Try
-                                                    End If
-                                                End If
-                                            Next lRead
-                                        Catch exc
-                                            excErr = New String(vbNullChar, stPikkus)
-                                            EstonianMorphology.getExceptionData(excErr)
-                                            outText = "Analüüsi võimetus: '" + sv + "'; " + exc.GetType.Name + ": " + exc.Message + ", data='" + EstonianMorphology.Trim0(excErr) + "'"
-                                            txtTulemus.Text += vbNewLine + outText + vbNewLine
-                                            EstonianMorphology.ana_reset()
-                                        Catch ex As Exception
-                                            outText = "Analüüsi võimetus: '" + sv + "'; " + ex.GetType.Name + ": " + ex.Message
-                                            txtTulemus.Text += vbNewLine + outText + vbNewLine
-                                        End Try
-                                    End If
-                                    .WriteElementString("t", sonvorm)
-                                    .WriteEndElement() ' </S>
+                        ' siin ainult lause sisu, iga tükk suunatakse analüsaatorisse juba
+                        For slJ2rg = 0 To lsTkid.GetUpperBound(0) Step 2
+                            vLsiNimi = String.Empty
+                            If lsTkid(slJ2rg).Length > 0 Then
+                                ' If the previous piece set jrgmise True, its <L> is still open and
+                                ' this piece continues the same sentence.
+                                If Not jrgmise Then
+                                    .WriteStartElement("L")
+                                    nUrind += 1
                                 End If
-                            Next
-                            ' trükimärgi järgi jagamise lahutamine, JUHUL.., kui edasi tuleb lause, seega vaja seda kontrollida või mitte
-                            If slJ2rg < lsTkid.GetUpperBound(0) Then
-                                ' Whenever slJ2rg is below the upper bound, slJ2rg+2 also exists,
-                                ' because a capture split always yields a piece after each
-                                ' delimiter, possibly an empty one.
-                                If lsTkid(slJ2rg + 1).StartsWith(".") Then
-                                    If lsTkid(slJ2rg + 2).Length > 0 Then
-                                        If System.Char.IsLower(lsTkid(slJ2rg + 2)(0)) Then ' kui suur, siis algab lause
-                                            jrgmise = True
-                                        Else
-                                            ' järgmine tükk on täht - KUI eelmine on punkt, siis pole veel punkt vaja jagada
-                                            ' sarnaselt: Ott T.; siis on ka "Dr. Prof." jne. - ei ole lause, kui järgnev täht on suur ja esimene täht on suur(tud)
-                                            If System.Text.RegularExpressions.Regex.IsMatch(vLsiNimi, "(\p{Lu}\p{Ll}{0,3}\.)+\s$") Then
+
+                                vLsiNimi = lsTkid(slJ2rg)
+
+                                ' liigendame trükimärgi (kui on) lauses
+                                If slJ2rg < lsTkid.GetUpperBound(0) Then
+                                    vLsiNimi += lsTkid(slJ2rg + 1)
+                                End If
+                                lstLugeda += vLsiNimi.Length
+                                ' Both counts are characters, but lstLugeda counts pieces after
+                                ' whitespace was collapsed, so the bar can stop short of full; it is
+                                ' set full after the loop.
+                                ProgressBar.Value = 100.0 * lstLugeda / lstPikkus
+
+                                ' sõnavormi selekteerimine (splitimisega) - sõna võib olla taga või ees teiste märkidega
+                                ' (tavaliselt trükimärkidega) - ei tunne igat võimalikku diakriitikaga sümbolit
+                                Dim sv_s() As String
+                                sv_s = System.Text.RegularExpressions.Regex.Split(vLsiNimi, "(\s)")
+
+                                ' iga sõnavormi analüüsitud väljundi parsimine vahi lõikes
+                                Dim sonvorm, sv As String
+                                For eOttu = 0 To sv_s.GetUpperBound(0) Step 2
+                                    sonvorm = String.Empty
+                                    sv = String.Empty
+                                    If sv_s(eOttu).Length > 0 Then
+                                        sonvorm = sv_s(eOttu)
+                                        ' Only letters go into sv, so "(Tere," is analysed as "Tere".
+                                        ' A token with no letters, such as a number, still gets an <S>
+                                        ' holding only <t>.
+                                        For slE2lik = 0 To CShort(sonvorm.Length - 1)
+                                            If Char.IsLetter(sonvorm(CInt(slE2lik))) Then
+                                                sv += sonvorm(CInt(slE2lik))
+                                            End If
+                                        Next
+                                        ' trükimärgi liimine sõnavormi külge - trükimärgid jäävad lauses sõnadest eraldi
+                                        If eOttu < sv_s.GetUpperBound(0) Then
+                                            ' The following space is kept in sonvorm, so <t> under
+                                            ' xml:space="preserve" reproduces the spacing of the
+                                            ' collapsed line.
+                                            sonvorm += sv_s(eOttu + 1)
+                                        End If
+
+                                        .WriteStartElement("S")
+                                        stj += 1
+
+                                        If sv.Length > 0 Then ' on sõnavorm
+                                            vormideArv += 1
+                                            vormiPikkusSumma += sv.Length
+
+                                            ' This overwrites only the start of the reused buffer and
+                                            ' puts a null after the word, so leftover text from the
+                                            ' previous call ends there. The last slot stays free
+                                            ' because analyys is given stPikkus - 1.
+                                            Mid$(ExcVorm, 1) = sv
+                                            Mid$(ExcVorm, sv.Length + 1, 1) = vbNullChar
+                                            valtud = New SortedList
+                                            Try
+                                                EstonianMorphology.analyys(ExcVorm, stPikkus - 1)
+                                                ExcLgTüüp = EstonianMorphology.Trim0(ExcVorm).Trim
+
+                                                ' The analysis comes back as lines separated by CR.
+                                                ' valtud is new for each word, so a repeated line is
+                                                ' written once and the word is listed in srts for the
+                                                ' final report.
+                                                For Each lRead As String In _
+                                                        ExcLgTüüp.Split(New [Char]() {Chr(13)})
+                                                    If valtud.ContainsKey(lRead) Then ' kontroll identsete kohta, s.t. sama morfoloogiaga, aga erinev alg- ja lõpptrükimärgiga
+                                                        '' pool sõnavorme on identsed, poolel ainult märgid on erinevad (erisuste lisamine, sellest polegi morfoloogilist infot vaja)
+                                                        '' mark only once
+                                                        If Not srts.ContainsKey(sv) Then
+                                                            srts.Add(sv, 1)
+                                                        End If
+                                                    Else
+                                                        valtud.Add(lRead, 1)
+                                                        ' kuna on leitud omaette eri vormid, siis suruda need outXML-sse >>>> write XML
+                                                        lRead = Regex.Replace(lRead, "\s+", " ").Trim
+                                                        ' Lines starting with "#" produce no <mg>. A line
+                                                        ' starting with "###" ends this word's analysis
+                                                        ' through Exit Try, skipping any later lines.
+                                                        If Not lRead.StartsWith("#") Then
+
+                                                            Dim lVorm() As String
+                                                            ' A line needs at least five space-separated fields,
+                                                            ' the fifth containing an underscore; fields 2, 3
+                                                            ' and 4 each lose their first character. A shorter
+                                                            ' line throws before <mg> is opened, and the general
+                                                            ' Catch then ends this word.
+                                                            lVorm = lRead.Split(New [Char]() {Chr(32)})
+                                                            Dim lgTüüp() As String
+                                                            ' After dropping the first character, the part
+                                                            ' before "_" is the muuttüüp and the part after it
+                                                            ' is the sõnaliik, although sl is written first.
+                                                            lgTüüp = lVorm(4).Substring(1).Split(New [Char]() {Chr(&H5F)})
+                                                            Dim sõnaliik As String = lgTüüp(1)
+
+                                                            .WriteStartElement("mg")
+                                                            ' panen terviku sees
+                                                            .WriteElementString("m", lVorm(3).Substring(1))
+
+                                                            ' vormigrammatiline info
+                                                            .WriteStartElement("grg")
+                                                            .WriteElementString("vk", lVorm(2).Substring(1))
+                                                            ' sõnaliik
+                                                            .WriteElementString("sl", sõnaliik)
+                                                            ' muuttüüp
+                                                            .WriteElementString("mt", lgTüüp(0))
+
+                                                            .WriteEndElement() ' </grg>
+                                                            .WriteEndElement() ' </mg>
+                                                        ElseIf lRead.StartsWith("###") Then
+                                                            Exit Try
+                                                        End If
+                                                    End If
+                                                Next lRead
+                                            Catch exc
+                                                excErr = New String(vbNullChar, stPikkus)
+                                                EstonianMorphology.getExceptionData(excErr)
+                                                outText = "Analüüsi võimetus: '" + sv + "'; " + exc.GetType.Name + ": " + exc.Message + ", data='" + EstonianMorphology.Trim0(excErr) + "'"
+                                                txtTulemus.Text += vbNewLine + outText + vbNewLine
+                                                EstonianMorphology.ana_reset()
+                                            Catch ex As Exception
+                                                outText = "Analüüsi võimetus: '" + sv + "'; " + ex.GetType.Name + ": " + ex.Message
+                                                txtTulemus.Text += vbNewLine + outText + vbNewLine
+                                            End Try
+                                        End If
+                                        .WriteElementString("t", sonvorm)
+                                        .WriteEndElement() ' </S>
+                                    End If
+                                Next
+                                ' trükimärgi järgi jagamise lahutamine, JUHUL.., kui edasi tuleb lause, seega vaja seda kontrollida või mitte
+                                If slJ2rg < lsTkid.GetUpperBound(0) Then
+                                    ' Whenever slJ2rg is below the upper bound, slJ2rg+2 also exists,
+                                    ' because a capture split always yields a piece after each
+                                    ' delimiter, possibly an empty one.
+                                    If lsTkid(slJ2rg + 1).StartsWith(".") Then
+                                        If lsTkid(slJ2rg + 2).Length > 0 Then
+                                            If System.Char.IsLower(lsTkid(slJ2rg + 2)(0)) Then ' kui suur, siis algab lause
                                                 jrgmise = True
                                             Else
-                                                ' järgmine tükk on täht - SUUR - ja lause lõpetatud
-                                                jrgmise = False
+                                                ' järgmine tükk on täht - KUI eelmine on punkt, siis pole veel punkt vaja jagada
+                                                ' sarnaselt: Ott T.; siis on ka "Dr. Prof." jne. - ei ole lause, kui järgnev täht on suur ja esimene täht on suur(tud)
+                                                If System.Text.RegularExpressions.Regex.IsMatch(vLsiNimi, "(\p{Lu}\p{Ll}{0,3}\.)+\s$") Then
+                                                    jrgmise = True
+                                                Else
+                                                    ' järgmine tükk on täht - SUUR - ja lause lõpetatud
+                                                    jrgmise = False
+                                                End If
                                             End If
+                                        Else
+                                            jrgmise = False
                                         End If
-                                    Else
+                                    Else ' punkt puudu
                                         jrgmise = False
                                     End If
-                                Else ' punkt puudu
+                                Else
+                                    ' A paragraph's last piece always reaches a False branch, so every
+                                    ' <L> is closed before </P> and a sentence never spans paragraphs.
                                     jrgmise = False
                                 End If
-                            Else
-                                ' A paragraph's last piece always reaches a False branch, so every
-                                ' <L> is closed before </P> and a sentence never spans paragraphs.
-                                jrgmise = False
+                                If Not jrgmise Then
+                                    .WriteEndElement() ' </L>
+                                End If
                             End If
-                            If Not jrgmise Then
-                                .WriteEndElement() ' </L>
-                            End If
-                        End If
 
-                    Next slJ2rg
-                    .WriteEndElement() ' </P>
-                End If
-            Next
-            .WriteEndElement() ' </dok>
-            .WriteEndDocument()
-
-            .Close()
-        End With
-
-        sfReader.Close()
-
-        ProgressBar.Value = ProgressBar.Maximum
-        Enabled = True
+                        Next slJ2rg
+                        .WriteEndElement() ' </P>
+                    End If
+                Next
+                .WriteEndElement() ' </dok>
+                .WriteEndDocument()
+            End With
+            ProgressBar.Value = ProgressBar.Maximum
+        Finally
+            If otXML IsNot Nothing Then otXML.Close()
+            If sfReader IsNot Nothing Then sfReader.Close()
+            Enabled = True
+        End Try
 
         nUlt = Now().Subtract(paraAlgus)
         ' With no words, 0 / 0 is Double division and prints as NaN. TimeSpan.Hours drops whole

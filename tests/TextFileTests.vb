@@ -55,6 +55,17 @@ Public Class TextFileTests
                    f.tsmiAva.PerformClick()
                    Assert.Equal(0, Ui.Vastamata)
                    Assert.Contains("XML: 2 lõiku, 3 lauset, 12 sõna.", f.txtTulemus.Text)
+
+                   ' Lukus väljundfail: sisend suletakse ja aken on jälle kasutatav.
+                   Dim lukus As String = Path.Combine(kaust, "lukus.xml")
+                   Using lukk As New FileStream(lukus, FileMode.Create, FileAccess.Write, FileShare.None)
+                       Ui.Vasta(Ui.Fail(f.OpenDialog, sisend(kaust)),
+                                Ui.Dialoog(Of belviTor.frmDlgGetEncoding)(Sub(d) d.OK_Button.PerformClick()),
+                                Ui.Fail(f.SaveDialog, lukus, 2))
+                       Assert.Throws(Of IOException)(Sub() f.tsmiAva.PerformClick())
+                   End Using
+                   Assert.True(f.Enabled)
+                   sisend(kaust)
                End Sub)
         Dim dok As New XmlDocument
         dok.Load(väljund)
