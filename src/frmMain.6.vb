@@ -50,7 +50,7 @@ Partial Public Class frmMain
                 'lemma otsimise parandus sidekriipsu juhtudel
                 If (syl = 1 Or synID.IndexOf("+") > -1) AndAlso sõnaArendatud = synID.Replace("+", String.Empty) Then
                     apost = synID.LastIndexOf("+")
-                    synID = synID.Substring(apost)
+                    If apost > -1 Then synID = synID.Substring(apost)
                 End If
                 If synID.LastIndexOf("-") > -1 Then
                     ' With a hyphen, only the part after the last hyphen is kept, marked with "+",
@@ -69,7 +69,7 @@ Partial Public Class frmMain
                 'lemma otsimise parandus sidekriipsu juhtudel
                 If syl = 1 AndAlso sõnaArendatud = synID.Replace("+", String.Empty) Then
                     apost = synID.LastIndexOf("+")
-                    synID = synID.Substring(apost)
+                    If apost > -1 Then synID = synID.Substring(apost)
                 End If
                 If synID.LastIndexOf("-") > -1 Then
                     synID = "+" & synID.Substring(synID.LastIndexOf("-") + 1).Trim()
@@ -86,7 +86,7 @@ Partial Public Class frmMain
                 'lemma otsimise parandus sidekriipsu juhtudel
                 If syl = 1 Then
                     apost = synID.LastIndexOf("+")
-                    synID = synID.Substring(apost)
+                    If apost > -1 Then synID = synID.Substring(apost)
                 End If
                 If synID.LastIndexOf("-") > -1 Then
                     synID = "+" & synID.Substring(synID.LastIndexOf("-") + 1).Trim()
@@ -104,7 +104,7 @@ Partial Public Class frmMain
                 'lemma otsimise parandus sidekriipsu juhtudel
                 If syl = 1 Then
                     apost = synID.LastIndexOf("+")
-                    synID = synID.Substring(apost)
+                    If apost > -1 Then synID = synID.Substring(apost)
                 End If
                 If tüvi.StartsWith("?") Then synID = "?" & synID
                 sp += 1
