@@ -51,6 +51,11 @@ Public Class DictionaryTests
                    Assert.Equal("OK...", käivita(f.MorfKirjeteLisamineToolStripMenuItem, fail, Ui.Teade())(0).Split(CChar(vbCr))(0))
                    esimene = File.ReadAllText(Path.Combine(kaust, "vsl1_uus.xml"))
                    Assert.Equal("OK...", käivita(f.MorfKirjeteLisamineToolStripMenuItem, fail, Ui.Teade())(0).Split(CChar(vbCr))(0))
+                   ' Ebaõnnestunud salvestuse järel on aken jälle kasutatav.
+                   Directory.CreateDirectory(Path.Combine(kaust, "vsl2_uus.xml"))
+                   File.Copy(fail, Path.Combine(kaust, "vsl2_org.xml"))
+                   Assert.Throws(Of UnauthorizedAccessException)(Sub() käivita(f.MorfKirjeteLisamineToolStripMenuItem, Path.Combine(kaust, "vsl2_org.xml")))
+                   Assert.True(f.Enabled)
                End Sub)
         Assert.Equal(esimene, File.ReadAllText(Path.Combine(kaust, "vsl1_uus.xml")))
         Dim dok = loe(Path.Combine(kaust, "vsl1_uus.xml"))
@@ -94,7 +99,7 @@ Public Class DictionaryTests
     <Fact>
     Public Sub Psv_AsendabSlMfpUuteMuutevormidega()
         Dim kaust As String = Ui.Kaust()
-        Dim fail As String = köide(kaust, "psv1_org.xml", "c", "psv",
+        Dim fail As String = köide(kaust, "psv10_org.xml", "c", "psv",
             "<A><P>" &
             "<mg><m>tähis</m><mfp><sl>S</sl></mfp></mg>" &
             "<mg><m>kõndima</m></mg>" &
@@ -104,14 +109,14 @@ Public Class DictionaryTests
                    Dim f = Ui.Peaaken()
                    käivita(f.tsmiPSVMorfo, fail, Ui.Teade())
                End Sub)
-        For Each nimi As String In New String() {"psv1_uus_i.xml", "psv1_uus.xml"}
+        For Each nimi As String In New String() {"psv10_uus_i.xml", "psv10_uus.xml"}
             Dim dok = loe(Path.Combine(kaust, nimi))
             Assert.Equal("19|2", tekst(dok, "//c:mg[c:m = 'tähis']/c:mfp/c:mt"))
             Assert.Equal("tähis|tähis[e|tähis[t|tähise[d|tähis[te|tähis[eid", tekst(dok, "//c:mg[c:m = 'tähis']/c:mfp[1]/c:gkg/c:mvg/c:mvgp/c:mv"))
             Assert.Equal("sg|pl", tekst(dok, "//c:mg[c:m = 'tähis']/c:mfp[1]/c:gkg/@c:gkn"))
             Assert.Equal("28|27", tekst(dok, "//c:mg[c:m = 'kõndima']/c:mfp/c:mt"))
             Assert.Equal("kõndi[ma|kõndi[da|kõn[nib|kõn[nitud", tekst(dok, "//c:mg[c:m = 'kõndima']/c:mfp[1]/c:gkg/c:mvg/c:mvgp/c:mv"))
-            Assert.Equal("S01", tekst(dok, "//c:mg[c:m = 'kala']/c:mfp"))
+            Assert.Equal("S01|kalakalakalakala[dkala[dekal[u1S", tekst(dok, "//c:mg[c:m = 'kala']/c:mfp"))
             Assert.Equal("", tekst(dok, "//c:mg[c:m = 'õpik']/c:mfp"))
         Next
     End Sub
@@ -131,6 +136,10 @@ Public Class DictionaryTests
         Ui.Run(Sub()
                    Dim f = Ui.Peaaken()
                    käivita(f.SõnaliigidSPToolStripMenuItem, fail, Ui.Teade())
+                   Directory.CreateDirectory(Path.Combine(kaust, "sp_2_uus.xml"))
+                   File.Copy(fail, Path.Combine(kaust, "sp_2_org.xml"))
+                   Assert.Throws(Of UnauthorizedAccessException)(Sub() käivita(f.SõnaliigidSPToolStripMenuItem, Path.Combine(kaust, "sp_2_org.xml")))
+                   Assert.True(f.Enabled)
                End Sub)
         Dim dok = loe(Path.Combine(kaust, "sp_1_uus.xml"))
         Assert.Equal("I", tekst(dok, "//p:mg[p:mag/p:m = 'ahoi']/p:sl[@p:ge = 'g']"))
