@@ -399,8 +399,8 @@ Partial Public Class frmMain
         sea_sqnastikuga(Math.Abs(CType(chkSqnastikuga.Checked, Short)))
     End Sub
 
-    Private Sub chkLiitsqnaga_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _chkWithCompounds.CheckedChanged
-        sea_liitsqna(Math.Abs(CType(_chkWithCompounds.Checked, Short)))
+    Private Sub chkLiitsqnaga_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkLiitsqnaga.CheckedChanged
+        sea_liitsqna(Math.Abs(CType(chkLiitsqnaga.Checked, Short)))
     End Sub
 
     Private Sub chkTuletusega_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkTuletusega.CheckedChanged

@@ -9,7 +9,7 @@ Partial Class frmMain
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmMain))
         Me.radFSkood = New System.Windows.Forms.RadioButton()
         Me.chkSqnastikuga = New System.Windows.Forms.CheckBox()
-        Me._chkWithCompounds = New System.Windows.Forms.CheckBox()
+        Me.chkLiitsqnaga = New System.Windows.Forms.CheckBox()
         Me.radKlaarkood = New System.Windows.Forms.RadioButton()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.tsmiFile = New System.Windows.Forms.ToolStripMenuItem()
@@ -79,15 +79,15 @@ Partial Class frmMain
         Me.chkSqnastikuga.Text = "koos sõnastikuga"
         Me.chkSqnastikuga.UseVisualStyleBackColor = True
         '
-        '_chkWithCompounds
+        'chkLiitsqnaga
         '
-        Me._chkWithCompounds.AutoSize = True
-        Me._chkWithCompounds.Location = New System.Drawing.Point(0, 24)
-        Me._chkWithCompounds.Name = "chkLiitsqnaga"
-        Me._chkWithCompounds.Size = New System.Drawing.Size(133, 17)
-        Me._chkWithCompounds.TabIndex = 1
-        Me._chkWithCompounds.Text = "koos liitsõna oletusega"
-        Me._chkWithCompounds.UseVisualStyleBackColor = True
+        Me.chkLiitsqnaga.AutoSize = True
+        Me.chkLiitsqnaga.Location = New System.Drawing.Point(0, 24)
+        Me.chkLiitsqnaga.Name = "chkLiitsqnaga"
+        Me.chkLiitsqnaga.Size = New System.Drawing.Size(133, 17)
+        Me.chkLiitsqnaga.TabIndex = 1
+        Me.chkLiitsqnaga.Text = "koos liitsõna oletusega"
+        Me.chkLiitsqnaga.UseVisualStyleBackColor = True
         '
         'radKlaarkood
         '
@@ -252,7 +252,7 @@ Partial Class frmMain
         Me.pnlAnaValikud.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.pnlAnaValikud.Controls.Add(Me.chkMarkSqna)
         Me.pnlAnaValikud.Controls.Add(Me.chkSqnastikuga)
-        Me.pnlAnaValikud.Controls.Add(Me._chkWithCompounds)
+        Me.pnlAnaValikud.Controls.Add(Me.chkLiitsqnaga)
         Me.pnlAnaValikud.Controls.Add(Me.chkTuletusega)
         Me.pnlAnaValikud.Location = New System.Drawing.Point(598, 71)
         Me.pnlAnaValikud.Name = "pnlAnaValikud"
@@ -481,7 +481,7 @@ Partial Class frmMain
     End Sub
     Friend WithEvents radFSkood As System.Windows.Forms.RadioButton
     Friend WithEvents chkSqnastikuga As System.Windows.Forms.CheckBox
-    Friend WithEvents _chkWithCompounds As System.Windows.Forms.CheckBox
+    Friend WithEvents chkLiitsqnaga As System.Windows.Forms.CheckBox
     Friend WithEvents radKlaarkood As System.Windows.Forms.RadioButton
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents tsmiFile As System.Windows.Forms.ToolStripMenuItem

@@ -107,7 +107,7 @@ Partial Public Class frmMain
             ' These options are forced for this run and are not restored afterwards.
             radVorminimi.Checked = True
             chkTuletusega.Checked = False
-            _chkWithCompounds.Checked = True
+            chkLiitsqnaga.Checked = True
             chkSqnastikuga.Checked = True
             chkVäljundiMärgid.Checked = True
             chkMarkSqna.Checked = True

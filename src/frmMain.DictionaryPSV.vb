@@ -8,7 +8,7 @@ Partial Public Class frmMain
     ''' sl-only mfp entries, adds new mfp entries per headword, and writes two copies of each
     ''' volume.
     ''' </summary>
-    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiPSVMorfo.Click
+    Private Sub tsmiPSVMorfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiPSVMorfo.Click
         '' põhisõnavara
         OpenDialog.FilterIndex = 3
         OpenDialog.Multiselect = True
@@ -95,7 +95,7 @@ Partial Public Class frmMain
         Try
             ' These options are set to fixed values for the run, whatever the user chose before.
             radVorminimi.Checked = True
-            chkTuletusega.Checked = False : _chkWithCompounds.Checked = True : chkSqnastikuga.Checked = True
+            chkTuletusega.Checked = False : chkLiitsqnaga.Checked = True : chkSqnastikuga.Checked = True
             chkVäljundiMärgid.Checked = True : chkMarkSqna.Checked = True
             ' print_into_file_sep stays 0, so the parsing branch below always runs. debug_level stays
             ' 1, so every lemma goes through getValtegaSqna.

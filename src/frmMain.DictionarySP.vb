@@ -5,10 +5,6 @@ Imports System.IO
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region "Käsurealt"
-
-#End Region
-
     ''' <summary>
     ''' Maps a one-letter morphology tag to the dictionary's short abbreviation. N and O both give
     ''' "num". Any other value, including an empty string, is returned unchanged.
@@ -156,7 +152,7 @@ Partial Public Class frmMain
             ' needs.
             Me.radVorminimi.Checked = True
             Me.chkTuletusega.Checked = False
-            Me._chkWithCompounds.Checked = False
+            Me.chkLiitsqnaga.Checked = False
             Me.chkSqnastikuga.Checked = True
             Me.chkVäljundiMärgid.Checked = False
             Me.chkMarkSqna.Checked = True

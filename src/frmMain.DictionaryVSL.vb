@@ -82,7 +82,7 @@ Partial Public Class frmMain
             ' restored afterwards.
             radVorminimi.Checked = True
             chkTuletusega.Checked = False
-            _chkWithCompounds.Checked = True
+            chkLiitsqnaga.Checked = True
             chkSqnastikuga.Checked = True
             chkVäljundiMärgid.Checked = True
             chkMarkSqna.Checked = True

@@ -201,7 +201,7 @@ Partial Public Class frmMain
 
         ' CShort(True) is -1 in VB, so Math.Abs turns the checkbox state into 1 or 0.
         sea_tuletusega(Math.Abs(CShort(chkTuletusega.Checked)))
-        sea_liitsqna(Math.Abs(CShort(_chkWithCompounds.Checked)))
+        sea_liitsqna(Math.Abs(CShort(chkLiitsqnaga.Checked)))
         sea_sqnastikuga(Math.Abs(CShort(chkSqnastikuga.Checked)))
         sea_vxljundvorm(vkKujuIndex)
         programDir = Directory.GetCurrentDirectory

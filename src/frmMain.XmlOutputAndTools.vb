@@ -83,7 +83,7 @@ Partial Public Class frmMain
                 .WriteAttributeString("xml:space", "preserve")
                 ' CInt(True) is -1 in Visual Basic, so Math.Abs turns each checkbox into "1" or "0".
                 .WriteAttributeString("tuletusega", Math.Abs(CInt(chkTuletusega.Checked)))
-                .WriteAttributeString("liitsqnaga", Math.Abs(CInt(_chkWithCompounds.Checked)))
+                .WriteAttributeString("liitsqnaga", Math.Abs(CInt(chkLiitsqnaga.Checked)))
                 .WriteAttributeString("sqnastikuga", Math.Abs(CInt(chkSqnastikuga.Checked)))
                 ' vkKujuIndex is 0 to 3, and getMyData maps these values to the four vk form radio
                 ' buttons.
@@ -353,8 +353,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub tsmiAnaXMLOutput_Click(sender As Object, e As EventArgs) Handles tsmiAnaXMLOutput.Click
-        Dim paraAegun As New frmAnaXMLOutput
-        paraAegun.ShowDialog()
+        Dim anaXMLOutputForm As New frmAnaXMLOutput
+        anaXMLOutputForm.ShowDialog()
     End Sub
 
     Private Sub btnBringToFront_Click(sender As Object, e As EventArgs) Handles btnBringToFront.Click
@@ -514,7 +514,7 @@ Partial Public Class frmMain
         kSqns += EstonianMorphology.MarkerEnd + chkSisendiMärgid.Checked.ToString
         kSqns += EstonianMorphology.MarkerEnd + chkVäljundiMärgid.Checked.ToString
         kSqns += EstonianMorphology.MarkerEnd + chkTuletusega.Checked.ToString
-        kSqns += EstonianMorphology.MarkerEnd + _chkWithCompounds.Checked.ToString
+        kSqns += EstonianMorphology.MarkerEnd + chkLiitsqnaga.Checked.ToString
         kSqns += EstonianMorphology.MarkerEnd + chkSqnastikuga.Checked.ToString
         kSqns += EstonianMorphology.MarkerEnd + chkMarkSqna.Checked.ToString
         kSqns += EstonianMorphology.MarkerEnd + CStr(EstonianMorphology.vkKujuIndex)
@@ -536,7 +536,7 @@ Partial Public Class frmMain
                 chkSisendiMärgid.Checked = CBool(abSqns(1))
                 chkVäljundiMärgid.Checked = CBool(abSqns(2))
                 chkTuletusega.Checked = CBool(abSqns(3))
-                _chkWithCompounds.Checked = CBool(abSqns(4))
+                chkLiitsqnaga.Checked = CBool(abSqns(4))
                 chkSqnastikuga.Checked = CBool(abSqns(5))
                 chkMarkSqna.Checked = CBool(abSqns(6))
                 EstonianMorphology.vkKujuIndex = Short.Parse(abSqns(7))

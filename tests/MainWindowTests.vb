@@ -87,7 +87,7 @@ Public Class MainWindowTests
                    f.txtSqnaOld.Text = "raudteele"
                    f.btnAnalyys.PerformClick()
                    Assert.Contains("### raudteele", f.txtTulemus.Text)
-                   f._chkWithCompounds.Checked = True
+                   f.chkLiitsqnaga.Checked = True
                    f.radSisekood.Checked = True
                    f.btnAnalyys.PerformClick()
                    Assert.Contains("# ----------" & vbCrLf & "raudteele =raud+tee+le  (18  >raud+tee !26_S", f.txtTulemus.Text)
@@ -106,7 +106,7 @@ Public Class MainWindowTests
 
                    f = Ui.Peaaken(seadedAlles:=True)
                    Assert.Equal("laulja", f.txtSqnaOld.Text)
-                   Assert.True(f.chkTuletusega.Checked And f._chkWithCompounds.Checked And f.radSisekood.Checked)
+                   Assert.True(f.chkTuletusega.Checked And f.chkLiitsqnaga.Checked And f.radSisekood.Checked)
                    Assert.False(f.chkSqnastikuga.Checked)
                    Assert.Equal("Tekstina", f.btnBringToFront.Text)
                    Assert.Equal(0, f.Controls.GetChildIndex(f.lvTulemus))
