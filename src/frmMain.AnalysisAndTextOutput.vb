@@ -64,7 +64,7 @@ Partial Public Class frmMain
         Dim eraldaja As String = ";"
         Dim kaalutud_sqna As String = ";"
 
-        sõned = sqna.Split(Chr(124))
+        sõned = sqna.Split("|"c)
 
         For Each sõne As String In sõned
             If eraldaja.Contains(";" & sõne & ";") Then Continue For
@@ -97,7 +97,7 @@ Partial Public Class frmMain
                 Dim s As String
                 Dim p_ As Integer
                 liikuv = "; "
-                sõned = puhver.Split(Chr(13))
+                sõned = puhver.Split(vbCr)
                 For rNr = 1 To sõned.GetUpperBound(0)
                     sarn = sõned(rNr)
                     p_ = sarn.IndexOf(vbTab)
@@ -124,11 +124,11 @@ Partial Public Class frmMain
 
                 If (r > 0) Then
                     Dim reaL() As String
-                    sõned = puhver.Split(Chr(124))
+                    sõned = puhver.Split("|"c)
                     For Each pik As String In sõned
-                        reaL = pik.Split(Chr(59))
+                        reaL = pik.Split(";"c)
                         lvi = New ListViewItem("")
-                        Dim Lemma() As String = reaL(0).Split(Chr(44))
+                        Dim Lemma() As String = reaL(0).Split(","c)
                         Dim valik As String
 
                         valik = Lemma(0) & "_" & Lemma(1) & " var " & Lemma(2)
@@ -298,7 +298,7 @@ Partial Public Class frmMain
         Dim ridadeKetaSummaTmp As Integer = 0
         värvimärgis = False
 
-        For Each andmeSõne In sisseAndmed.Split(Chr(13))
+        For Each andmeSõne In sisseAndmed.Split(vbCr)
             andmeSõne = andmeSõne.Trim
             tulemusTekst &= vbCrLf & andmeSõne
 
@@ -327,7 +327,7 @@ Partial Public Class frmMain
                 lvi.SubItems.Add(vormikood)
                 lvi.SubItems.Add(analyysOsa(3).Trim)
 
-                lemmaosa = analyysOsa(4).Trim.Split(Chr(95))
+                lemmaosa = analyysOsa(4).Trim.Split("_"c)
                 lemma = lemmaosa(0)
                 muutkood = lemmaosa(1)
 
@@ -363,7 +363,7 @@ Partial Public Class frmMain
                 lvi.SubItems.Add(vormikood)
                 lvi.SubItems.Add(analyysOsa(3).Trim)
 
-                lemmaosa = analyysOsa(4).Trim.Split(Chr(95))
+                lemmaosa = analyysOsa(4).Trim.Split("_"c)
                 lemma = lemmaosa(0)
                 muutkood = lemmaosa(1)
 

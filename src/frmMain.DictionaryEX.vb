@@ -60,7 +60,7 @@ Partial Public Class frmMain
         ' The dictionary code is the last segment of the namespace URI, padded to three
         ' characters with "_". "/ex" gives "ex_" and "/epf" stays "epf". A longer segment is
         ' not shortened, so it can never equal the three-character file prefix.
-        vocCode = xNamespace.Substring(xNamespace.LastIndexOf("/") + 1).PadRight(3, CChar("_"))
+        vocCode = xNamespace.Substring(xNamespace.LastIndexOf("/") + 1).PadRight(3, "_"c)
 
         ' This runs before Substring(0, 3) and Chars(3), which would throw on a name shorter
         ' than four characters.
@@ -259,7 +259,7 @@ Partial Public Class frmMain
                         prevVorms = ";"
                         Dim labeledVorms As String
                         labeledVorms = ";"
-                        For Each strVorm In strLemmaVtuletuseta.Split(CChar("|"))
+                        For Each strVorm In strLemmaVtuletuseta.Split("|"c)
 
                             ' The first check removes exact repeats of the raw entry. The second
                             ' check, after the label is split off, lets the same form with a
@@ -325,7 +325,7 @@ Partial Public Class frmMain
                             If slexMult Then
                                 If sl.Contains("~") Then
                                     strMt2alt = "~"
-                                    Dim sls As String() = sl.Split(CChar("~"))
+                                    Dim sls As String() = sl.Split("~"c)
                                     For Each sd As String In sls
                                         Dim sl2 As String = sd.Substring(sd.IndexOf("_") + 1)
                                         If Not strMt2b.Contains(sl2) Then
@@ -334,7 +334,7 @@ Partial Public Class frmMain
                                     Next
                                 Else
                                     strMt2alt = "?"
-                                    Dim sls As String() = sl.Split(CChar("?"))
+                                    Dim sls As String() = sl.Split("?"c)
                                     For Each sd As String In sls
                                         Dim sl2 As String = sd.Substring(sd.IndexOf("_") + 1)
                                         If Not strMt2b.Contains(sl2) Then
@@ -386,11 +386,11 @@ Partial Public Class frmMain
                                     ' The later fields are "Tag=form,offset", with alternatives
                                     ' joined by "~". Example:
                                     ' "19,S,1;SgN=abc,2;SgG=abcd,2~abce,3".
-                                    Dim strSpl() As String = tuleneLemma.Split(CChar("|"))
+                                    Dim strSpl() As String = tuleneLemma.Split("|"c)
                                     For Ido As Integer = 0 To strSpl.GetUpperBound(0)
                                         Dim strLine As String = strSpl(Ido)
-                                        Dim sortedVorm() As String = strLine.Split(CChar(";"))
-                                        Dim strLex() As String = sortedVorm(0).Split(CChar(","))
+                                        Dim sortedVorm() As String = strLine.Split(";"c)
+                                        Dim strLex() As String = sortedVorm(0).Split(","c)
 
                                         Dim kandLP As String
                                         kandLP = strLex(0) & "_" & strLex(1) & " var " & strLex(2)
@@ -402,9 +402,9 @@ Partial Public Class frmMain
                                         ' class string, even one containing "V", uses the noun
                                         ' list.
                                         If tunnusedVVart = "V" Then
-                                            tunnusedV = satpath.Substring(1, satpath.Length - 2).Split(CChar(";"))
+                                            tunnusedV = satpath.Substring(1, satpath.Length - 2).Split(";"c)
                                         Else
-                                            tunnusedV = clspath.Substring(1, clspath.Length - 2).Split(CChar(";"))
+                                            tunnusedV = clspath.Substring(1, clspath.Length - 2).Split(";"c)
                                         End If
 
                                         Dim kandLEX As String
@@ -431,9 +431,9 @@ Partial Public Class frmMain
                                                 If tunnuse.Length = 0 Then tunnuse = "-,-1"
 
                                                 Dim tavad As String()
-                                                tavad = tunnuse.Split(CChar("~"))
+                                                tavad = tunnuse.Split("~"c)
                                                 Dim kandMT As String()
-                                                kandMT = tavad(0).Split(CChar(","))
+                                                kandMT = tavad(0).Split(","c)
                                                 Dim strMT As String
                                                 Dim offset As String
                                                 strMT = kandMT(0)
@@ -483,7 +483,7 @@ Partial Public Class frmMain
                                                 If tavad.GetUpperBound(0) > 0 Then
                                                     For I2 As Integer = 1 To tavad.GetUpperBound(0)
                                                         Dim tava As String = tavad(I2)
-                                                        kandMT = tava.Split(CChar(","))
+                                                        kandMT = tava.Split(","c)
                                                         strMT = kandMT(0)
                                                         offset = kandMT(1)
                                                         If offset > 0 Then
@@ -676,9 +676,9 @@ Partial Public Class frmMain
                                             ' longer string such as "SA" uses the noun list and
                                             ' gets one sl per letter.
                                             If toGrp = "V" Then
-                                                tunnusedV = satpath.Substring(1, satpath.Length - 2).Split(CChar(";"))
+                                                tunnusedV = satpath.Substring(1, satpath.Length - 2).Split(";"c)
                                             Else
-                                                tunnusedV = clspath.Substring(1, clspath.Length - 2).Split(CChar(";"))
+                                                tunnusedV = clspath.Substring(1, clspath.Length - 2).Split(";"c)
                                             End If
                                             Dim tuleneLemmaV As String
                                             tuleneLemmaV = String.Empty

@@ -158,7 +158,7 @@ Partial Public Class frmMain
                         liik = "yh"
                     End If
                     ' An empty lemma string skips the headword and adds nothing to it.
-                    Dim vvar As String = CStr(getLemmasForSyn(pealiniSõna))
+                    Dim vvar As String = getLemmasForSyn(pealiniSõna)
 
                     If vvar.Length <> 0 Then
                         Dim allikas, vvv As String
@@ -178,7 +178,7 @@ Partial Public Class frmMain
 
                         ' CChar keeps only the first character of MarkerStart as the separator; empty
                         ' pieces are skipped.
-                        Dim words() As String = CType(vvar, String).Split(CChar(EstonianMorphology.MarkerStart))
+                        Dim words() As String = vvar.Split(CChar(EstonianMorphology.MarkerStart))
                         For Each word As String In words
                             If word = String.Empty Then Continue For
                             ' Lemmas are tracked in a ';'-delimited string so a repeated lemma is
@@ -214,7 +214,7 @@ Partial Public Class frmMain
                             End If
                             Dim words0 As String = ";" : Dim kuvada As String = ";"
 
-                            Dim words1() As String = CType(vvvm8tete, String).Split(CType("|"c, Char))
+                            Dim words1() As String = vvvm8tete.Split("|"c)
                             For Each word1 As String In words1
                                 If words0.Contains(";" & word1 & ";") Then Continue For Else words0 += word1 + ";"
 
@@ -317,30 +317,30 @@ Partial Public Class frmMain
                                     Dim sv_vi As Integer = 0
                                     If sõnaMuutevormid0 > 0 Then
                                         Dim predValues As SortedList = New SortedList()
-                                        Dim lines() As String = morfotekst.Split(CType("|"c, Char))
+                                        Dim lines() As String = morfotekst.Split("|"c)
                                         For lv_i As Integer = 0 To lines.GetUpperBound(0)
                                             Dim lv As String = lines(lv_i)
                                             Dim info, cls As String
 
-                                            Dim p_elemendid1 As String() = lv.Split(CType(";"c, Char))
+                                            Dim p_elemendid1 As String() = lv.Split(";"c)
                                             ' The first field of each line is "class,info,variant".
                                             ' Fewer than three comma parts throw IndexOutOfRange
                                             ' outside the Try.
-                                            Dim p_elemendid0 As String() = p_elemendid1(0).Split(CType(","c, Char))
+                                            Dim p_elemendid0 As String() = p_elemendid1(0).Split(","c)
                                             Dim akronüüm As String = p_elemendid0(0) & "_" & p_elemendid0(1) & " var " & p_elemendid0(2)
                                             info = p_elemendid0(1)
                                             Dim p_elemendid() As String
                                             Select Case info
                                                 Case "V"
-                                                    p_elemendid = CType(algvorm_vv_sg_gr, String).Substring(1, algvorm_vv_sg_gr.Length - 2).Split(CType(";"c, Char))
+                                                    p_elemendid = algvorm_vv_sg_gr.Substring(1, algvorm_vv_sg_gr.Length - 2).Split(";"c)
                                                 Case Else
-                                                    p_elemendid = CType(algvorm_vv_pl_gr, String).Substring(1, algvorm_vv_pl_gr.Length - 2).Split(CType(";"c, Char))
+                                                    p_elemendid = algvorm_vv_pl_gr.Substring(1, algvorm_vv_pl_gr.Length - 2).Split(";"c)
                                             End Select
 
                                             cls = p_elemendid0(0)
                                             ' The engine's class may lack a leading zero; padding it
                                             ' to two digits makes "2" match "02_S" in the index.
-                                            Dim klsx As String = cls.PadLeft(2, CType("0"c, Char))
+                                            Dim klsx As String = cls.PadLeft(2, "0"c)
 
                                             Console.WriteLine("'{0}' - {1}", pealiniSõna, verhindex)
                                             ' An index that does not pass the pair test, such as
@@ -371,8 +371,8 @@ Partial Public Class frmMain
                                                     If p_vaartused.Length = 0 Then
                                                         p_vaartused = "-,-1"
                                                     End If
-                                                    Dim p_vaartused1() As String = p_vaartused.Split(CType("~"c, Char))
-                                                    Dim p_vaartused2() As String = p_vaartused1(0).Split(CType(","c, Char))
+                                                    Dim p_vaartused1() As String = p_vaartused.Split("~"c)
+                                                    Dim p_vaartused2() As String = p_vaartused1(0).Split(","c)
                                                     Dim vttk As String = p_vaartused2(0)
                                                     Dim vnt As String = p_vaartused2(1)
                                                     ' The number after the comma is a position in the
@@ -417,7 +417,7 @@ Partial Public Class frmMain
                                                     ' the lookup here finds a value.
                                                     If p_vaartused1.GetUpperBound(0) > 0 Then
                                                         For lyg_i As Integer = 1 To p_vaartused1.GetUpperBound(0)
-                                                            p_vaartused2 = p_vaartused1(lyg_i).Split(CType(","c, Char))
+                                                            p_vaartused2 = p_vaartused1(lyg_i).Split(","c)
                                                             vttk = p_vaartused2(0)
                                                             vnt = p_vaartused2(1)
                                                             If CDbl(vnt) > 0 Then
@@ -629,9 +629,9 @@ Partial Public Class frmMain
                                             ' such as "SV" uses the noun list.
                                             Select Case klss1
                                                 Case "V"
-                                                    p_elemendidL = CType(algvorm_vv_sg_gr, String).Substring(1, algvorm_vv_sg_gr.Length - 2).Split(CType(";"c, Char))
+                                                    p_elemendidL = algvorm_vv_sg_gr.Substring(1, algvorm_vv_sg_gr.Length - 2).Split(";"c)
                                                 Case Else
-                                                    p_elemendidL = CType(algvorm_vv_pl_gr, String).Substring(1, algvorm_vv_pl_gr.Length - 2).Split(CType(";"c, Char))
+                                                    p_elemendidL = algvorm_vv_pl_gr.Substring(1, algvorm_vv_pl_gr.Length - 2).Split(";"c)
                                             End Select
 
                                             Dim c1nde As System.Xml.XmlElement = Nothing

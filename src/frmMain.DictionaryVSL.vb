@@ -130,7 +130,7 @@ Partial Public Class frmMain
                     ' selected again on a later run.
                     If strLemma.IndexOf(" ") > -1 Then GoTo LABELmg2
                     If strLemma.EndsWith("-") Or strLemma.EndsWith("+") Then GoTo LABELmg2
-                    strSqnaga = CStr(getLemmasForSyn(strLemma))
+                    strSqnaga = getLemmasForSyn(strLemma)
                     Dim grgNode, mvgNode As Xml.XmlElement
                     ' No reading was found, so a "###" placeholder grg is added. It is not counted
                     ' in intKokku.
@@ -193,7 +193,7 @@ Partial Public Class frmMain
                             Dim ëVormiSqna, ëVariant As String
                             ëVormiSqna = ";"
                             ëVariant = ";"
-                            For Each strVormike In strVormiSqna.Split(CChar("|"))
+                            For Each strVormike In strVormiSqna.Split("|"c)
                                 If ëVormiSqna.Contains(";" & strVormike & ";") Then Continue For
                                 ëVormiSqna = ëVormiSqna & strVormike & ";"
                                 strTüüp_ = String.Empty
@@ -250,7 +250,7 @@ Partial Public Class frmMain
                                     If strTüüp_.Contains("~") Then
                                         strBaasvariant = "~"
                                         Dim oneVariantv, variantsona As String
-                                        tüübiosad = strTüüp_.Split(CChar("~"))
+                                        tüübiosad = strTüüp_.Split("~"c)
                                         For Each oneVariantv In tüübiosad
                                             variantsona = oneVariantv.Substring(oneVariantv.IndexOf("_") + 1)
                                             If Not sarnane.Contains(variantsona) Then
@@ -260,7 +260,7 @@ Partial Public Class frmMain
                                     Else
                                         strBaasvariant = "?"
                                         Dim oneVariantv, variantsona As String
-                                        tüübiosad = strTüüp_.Split(CChar("?"))
+                                        tüübiosad = strTüüp_.Split("?"c)
                                         For Each oneVariantv In tüübiosad
                                             variantsona = oneVariantv.Substring(oneVariantv.IndexOf("_") + 1)
                                             If Not sarnane.Contains(variantsona) Then
@@ -289,13 +289,13 @@ Partial Public Class frmMain
                                         ' Rows are separated by "|". Each row is "code,kind,var"
                                         ' followed by ";Tag=form,pos~form,pos" parts, so tmOsad
                                         ' needs at least three comma parts.
-                                        Dim tahed As String() = tyybid.Split(CChar("|"))
+                                        Dim tahed As String() = tyybid.Split("|"c)
                                         Dim taht1 As String
                                         Dim iTaht, m0, i As Integer
                                         For iTaht = 0 To tahed.GetUpperBound(0)
                                             taht1 = tahed(iTaht)
-                                            Dim osadTaht As String() = taht1.Split(CChar(";"))
-                                            Dim tmOsad As String() = osadTaht(0).Split(CChar(","))
+                                            Dim osadTaht As String() = taht1.Split(";"c)
+                                            Dim tmOsad As String() = osadTaht(0).Split(","c)
                                             Dim tvm As String = tmOsad(0) & "_" & tmOsad(1) & " var " & tmOsad(2)
                                             Dim strVormiLiik As String = tmOsad(1) 'vormiliik_
                                             Dim tg As String()
@@ -303,9 +303,9 @@ Partial Public Class frmMain
                                                 ' Stripping the outer ";" before Split avoids empty
                                                 ' entries. For example, ";Sup;Inf;" gives {"Sup",
                                                 ' "Inf"}.
-                                                tg = strTeguseliigegaM.Substring(1, strTeguseliigegaM.Length - 2).Split(CChar(";"))
+                                                tg = strTeguseliigegaM.Substring(1, strTeguseliigegaM.Length - 2).Split(";"c)
                                             Else
-                                                tg = strS6naliikegaM.Substring(1, strS6naliikegaM.Length - 2).Split(CChar(";"))
+                                                tg = strS6naliikegaM.Substring(1, strS6naliikegaM.Length - 2).Split(";"c)
                                             End If
                                             Dim vormiliigikood As String = tmOsad(0) 'liigikood_
                                             Dim strKood As String = vormiliigikood
@@ -321,8 +321,8 @@ Partial Public Class frmMain
                                                     ' An empty form becomes "-,-1", which is stored as
                                                     ' "-" and left out of the output.
                                                     If tahtvormivariant.Length = 0 Then tahtvormivariant = "-,-1"
-                                                    Dim variandid As String() = tahtvormivariant.Split(CChar("~"))
-                                                    Dim tvl As String() = variandid(0).Split(CChar(","))
+                                                    Dim variandid As String() = tahtvormivariant.Split("~"c)
+                                                    Dim tvl As String() = variandid(0).Split(","c)
                                                     Dim ttv As String = tvl(0)
                                                     Dim tv_ As String = tvl(1)
                                                     ' A positive position inserts "[" at that index when
@@ -344,7 +344,7 @@ Partial Public Class frmMain
                                                     If flagLibamine = True AndAlso map1.ContainsKey(tv) Then
                                                         If ttv <> "-" Then
                                                             Dim osad3 As String()
-                                                            osad3 = map1(tv).ToString.Split(CChar(" "))
+                                                            osad3 = map1(tv).ToString.Split(" "c)
                                                             If Array.IndexOf(osad3, ttv) < 0 Then
                                                                 map1(tv) &= " ~ " & ttv
                                                             End If
@@ -357,7 +357,7 @@ Partial Public Class frmMain
                                                     ' positive.
                                                     If variandid.GetUpperBound(0) > 0 Then 'Kui esineb variante
                                                         For i = 1 To variandid.GetUpperBound(0)
-                                                            tvl = variandid(i).Split(CChar(","))
+                                                            tvl = variandid(i).Split(","c)
                                                             ttv = tvl(0)
                                                             tv_ = tvl(1)
                                                             If CDbl(tv_) > 0 Then
@@ -541,9 +541,9 @@ Partial Public Class frmMain
                                             ' tags. Any other value, such as "SV", uses the noun
                                             ' tags.
                                             If strLiik = "V" Then
-                                                tüüp0 = strTeguseliigegaM.Substring(1, strTeguseliigegaM.Length - 2).Split(CChar(";"))
+                                                tüüp0 = strTeguseliigegaM.Substring(1, strTeguseliigegaM.Length - 2).Split(";"c)
                                             Else
-                                                tüüp0 = strS6naliikegaM.Substring(1, strS6naliikegaM.Length - 2).Split(CChar(";"))
+                                                tüüp0 = strS6naliikegaM.Substring(1, strS6naliikegaM.Length - 2).Split(";"c)
                                             End If
                                             Dim strTõmmis As String
                                             strTõmmis = String.Empty

@@ -2,7 +2,7 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
 #Region "   Sünonüümid     "
-    Private Function getLemmasForSyn(ByVal sõna As String)
+    Private Function getLemmasForSyn(ByVal sõna As String) As String
         Dim sp As Integer
         Dim fstAnalyysiDetailid() As String
         Dim synID As String = String.Empty

@@ -77,7 +77,7 @@ Partial Public Class frmMain
         ' found types.
         rxStr = sqna
 
-        Dim delimi As Char = Chr(124) ' "|"
+        Dim delimi As Char = "|"c
         tyybid = Split(pTokened, delimi)
 
         For Each sqna1 As String In tyybid
@@ -89,7 +89,7 @@ Partial Public Class frmMain
             rxStr += vbCrLf + sqna1 + " " + tyybiline
 
             ' bugfix: kunagi esinesid dubleeritud näited, kui üks sõna oli tuvastatud mitu lemmat. 
-            For Each setup As String In tyybiline.Split(New Char() {delimi})
+            For Each setup As String In tyybiline.Split(delimi)
                 setup = setup.Trim
                 parts = setup.Split(parTüübiEraldajad)
                 muuttüübid = String.Empty
@@ -97,7 +97,7 @@ Partial Public Class frmMain
 
 
                 For Each tyyb As String In parts
-                    näideLemmad = tyyb.Split(New Char() {"_"c})
+                    näideLemmad = tyyb.Split("_"c)
                     If muuttüübid.Length > 0 Then
                         ' Parts are joined with "~" if the setup contains one, otherwise with "?",
                         ' otherwise with nothing. For example, parts "22_S" and "26_S" in a setup
@@ -229,19 +229,19 @@ Partial Public Class frmMain
                 End If
                 If valt Then
                     If Not (buff.StartsWith(";") Or buff.StartsWith("@")) Then
-                        väljad = buff.Split(New Char() {CChar(",")})
+                        väljad = buff.Split(","c)
                         ' Section lines need at least three fields; the first field is the key and
                         ' the third the name, and a repeated key throws on Add.
                         slSõnaliigid.Add(väljad(0).Trim, väljad(2).Trim)
                     End If
                 ElseIf tuletus Then
                     If Not (buff.StartsWith(";") Or buff.StartsWith("@")) Then
-                        väljad = buff.Split(New Char() {CChar(",")})
+                        väljad = buff.Split(","c)
                         slKäänded.Add(väljad(0).Trim, väljad(2).Trim)
                     End If
                 Else
                     If Not (buff.StartsWith(";") Or buff.StartsWith("@")) Then
-                        bufferStr = buff.Split(New Char() {CChar(",")})
+                        bufferStr = buff.Split(","c)
                         ' Lines before any @ section need at least five comma-separated fields:
                         ' code, three alternative codes and the value. The code in the first field
                         ' is added unconditionally, so a repeated code throws; the three

@@ -197,7 +197,7 @@ Partial Public Class frmMain
                                                 ' written once and the word is listed in srts for the
                                                 ' final report.
                                                 For Each lRead As String In _
-                                                        ExcLgTüüp.Split(New [Char]() {Chr(13)})
+                                                        ExcLgTüüp.Split(vbCr)
                                                     If valtud.ContainsKey(lRead) Then ' kontroll identsete kohta, s.t. sama morfoloogiaga, aga erinev alg- ja lõpptrükimärgiga
                                                         '' pool sõnavorme on identsed, poolel ainult märgid on erinevad (erisuste lisamine, sellest polegi morfoloogilist infot vaja)
                                                         '' mark only once
@@ -219,12 +219,12 @@ Partial Public Class frmMain
                                                             ' and 4 each lose their first character. A shorter
                                                             ' line throws before <mg> is opened, and the general
                                                             ' Catch then ends this word.
-                                                            lVorm = lRead.Split(New [Char]() {Chr(32)})
+                                                            lVorm = lRead.Split(" "c)
                                                             Dim lgTüüp() As String
                                                             ' After dropping the first character, the part
                                                             ' before "_" is the muuttüüp and the part after it
                                                             ' is the sõnaliik, although sl is written first.
-                                                            lgTüüp = lVorm(4).Substring(1).Split(New [Char]() {Chr(&H5F)})
+                                                            lgTüüp = lVorm(4).Substring(1).Split("_"c)
                                                             Dim sõnaliik As String = lgTüüp(1)
 
                                                             .WriteStartElement("mg")
@@ -401,7 +401,7 @@ Partial Public Class frmMain
         väljundTekst = sqna + vbNewLine + vg '' sisend esiteoseks
         ' Variants are separated by "|". In each one, the text after the last space holds the type
         ' codes and the text before it is the lemma.
-        For Each lemma As String In vg.Split(New [Char]() {Chr(&H7C)}) ' '|'
+        For Each lemma As String In vg.Split("|"c)
             iIndeks += 1
             lvL = New ListViewItem(iIndeks)
             sLemma = lemma
@@ -421,7 +421,7 @@ Partial Public Class frmMain
                 ' by "~" if the whole tail holds "~", otherwise by "?" if it holds "?", and with
                 ' no separator if it holds neither. The code after it is added once to tGrg.
                 For Each eLiide As String In cLiid
-                    nElem = eLiide.Split(New [Char]() {Chr(&H5F)})
+                    nElem = eLiide.Split("_"c)
                     If allinT.Length > 0 Then
                         If tComb.IndexOf("~") > -1 Then
                             allinT += "~"
@@ -475,11 +475,11 @@ Partial Public Class frmMain
         alleinT = sqna
         ' Each "|" entry must hold three ";"-separated fields: syllabified form, syllable count
         ' and letter count.
-        For Each sonje As String In resLine.Split(New [Char]() {Chr(&H7C)}) ' '|'
+        For Each sonje As String In resLine.Split("|"c)
             alleinT += vbNewLine + sonje
             iIndeks += 1
             lvL = New ListViewItem(iIndeks)
-            parTkid = sonje.Split(New [Char]() {Chr(&H3B)})
+            parTkid = sonje.Split(";"c)
             lvL.SubItems.Add(parTkid(0))
             lvL.SubItems.Add(parTkid(1))
             lvL.SubItems.Add(parTkid(2))
