@@ -12,7 +12,7 @@ Partial Public Class frmMain
         Dim Valiknimi, sqna As String
         Dim sõned() As String
         Dim sqnaMuudetud As String
-        Dim menuFlags As Short
+        Dim märgitud As Short
 
         sqnaOld = txtSqnaOld.Text.Trim
         If (sqnaOld.Length = 0) Then Exit Sub
@@ -27,22 +27,22 @@ Partial Public Class frmMain
         sqnaMuudetud = Regex.Replace(sqnaMuudetud, mitteTähedPtrn, String.Empty)
 
         If chkVäljundiMärgid.Checked Then
-            menuFlags = 1
+            märgitud = 1
             sqna = getValtegaSqna(sqnaMuudetud)
         Else
-            menuFlags = 0
+            märgitud = 0
             sqna = sqnaMuudetud
         End If
 
-        Dim menuVal, vktS As Short
+        Dim viis, koodiKuju As Short
         Dim kktyp_lft As Integer
 
 
-        menuVal = 0
-        vktS = vkKujuIndex
+        viis = 0
+        koodiKuju = vkKujuIndex
 
 
-        vktS = (vktS + 2) Mod 3
+        koodiKuju = (koodiKuju + 2) Mod 3
         kktyp_lft = 0
         Dim sõnuKokku As Integer = 0
         Dim kj As String = String.Empty
@@ -79,19 +79,19 @@ Partial Public Class frmMain
             kaalutud_sqna &= sõne & ";"
 
             puhver = String.Empty
-            Dim paralleelid As Short = leiaTyybid(sõne, puhver, menuFlags)
+            Dim paralleelid As Short = leiaTyybid(sõne, puhver, märgitud)
             sõnuKokku += paralleelid
 
-            Dim vktlr As Short = 110
+            Dim tüübiSuurus As Short = 110
             Dim r As Short
 
             puhver = New String(vbNullChar, 10000)
 
-            r = paradigmaString(sõne, menuFlags, vktS, puhver, paralleelid * vktlr, menuVal)
+            r = paradigmaString(sõne, märgitud, koodiKuju, puhver, paralleelid * tüübiSuurus, viis)
             puhver = Trim0(puhver).Trim()
             kktyp_lft += r
 
-            If (menuVal = 12) Then
+            If (viis = 12) Then
                 Dim liikuv As String
                 Dim sarn As String
                 Dim s As String
@@ -113,7 +113,7 @@ Partial Public Class frmMain
                 Next
                 liikuv = liikuv.Substring(0, liikuv.Length - 2)
                 kj = liikuv
-            ElseIf menuVal = 0 Then
+            ElseIf viis = 0 Then
 
                 Dim upUpLoop As Integer = 0
                 If (kj.Length > 0) Then
@@ -188,7 +188,7 @@ Partial Public Class frmMain
                     Next
                 End If
 
-            ElseIf menuVal = 1 Then
+            ElseIf viis = 1 Then
                 kj = sõne & vbTab & "-----" & vbTab & puhver
             End If
 

@@ -112,15 +112,15 @@ Partial Public Class frmMain
             chkVäljundiMärgid.Checked = True
             chkMarkSqna.Checked = True
 
-            ' i is passed to paradigmaString, and results are written only when i is 0.
-            Dim i As Short
-            i = 0
+            ' viis is passed to paradigmaString, and results are written only when viis is 0.
+            Dim viis As Short
+            viis = 0
 
-            Dim clsind As Short
-            clsind = 0
+            Dim koodiKuju As Short
+            koodiKuju = 0
 
-            Dim imptype As Short
-            imptype = 1
+            Dim märgitud As Short
+            märgitud = 1
 
             ' The leading and trailing ";" let Contains(";" & tag & ";") match only whole tags.
             ' Substring(1, Length - 2) removes them before Split.
@@ -249,7 +249,7 @@ Partial Public Class frmMain
                         End If
 
                         strLemmaVtuletuseta = String.Empty
-                        If imptype = 1 Then
+                        If märgitud = 1 Then
                             strLemmaVtuletuseta = getValtegaSqna(strLemmaTmp)
                         Else
                             strLemmaVtuletuseta = strLemmaTmp
@@ -281,7 +281,7 @@ Partial Public Class frmMain
 
                             tuleneLemma = String.Empty
                             Dim vlen As Short
-                            vlen = EstonianMorphology.leiaTyybid(strVorm, tuleneLemma, imptype)
+                            vlen = EstonianMorphology.leiaTyybid(strVorm, tuleneLemma, märgitud)
                             totvlen += vlen
 
                             ' When the form has no label of its own, the label comes from the text
@@ -344,18 +344,18 @@ Partial Public Class frmMain
                                 End If
                             End If
 
-                            Dim pitch As Short
-                            pitch = 110
+                            Dim tüübiSuurus As Short
+                            tüübiSuurus = 110
                             ' This is a 10000-character buffer padded with ChrW(0) for the
                             ' paradigm output. Trim0 and Trim remove the padding afterwards.
                             tuleneLemma = New String(ChrW(0), 10000)
                             Dim rodlen As Short
                             Try
-                                ' vlen and pitch are both Short, so the product is computed as
+                                ' vlen and tüübiSuurus are both Short, so the product is computed as
                                 ' Short and overflows once vlen reaches 298 (298 * 110 = 32780 >
                                 ' 32767). The resulting OverflowException is raised inside the
                                 ' Try, so that form gets a "111" marker instead of a paradigm.
-                                rodlen = EstonianMorphology.paradigmaString(strVorm, imptype, clsind, tuleneLemma, CShort(vlen * pitch), i)
+                                rodlen = EstonianMorphology.paradigmaString(strVorm, märgitud, koodiKuju, tuleneLemma, CShort(vlen * tüübiSuurus), viis)
                             Catch exn As Exception
                                 Console.WriteLine("{0}: 111", strMsyn)
 
@@ -374,7 +374,7 @@ Partial Public Class frmMain
                             tuleneLemma = EstonianMorphology.Trim0(tuleneLemma).Trim
                             totlen += rodlen
 
-                            If i = 0 Then
+                            If viis = 0 Then
                                 Dim ridu As Integer = 0
                                 If rodlen > 0 Then
                                     Dim pairlist As SortedList

@@ -97,11 +97,11 @@ Partial Public Class frmMain
             radVorminimi.Checked = True
             chkTuletusega.Checked = False : chkLiitsqnaga.Checked = True : chkSqnastikuga.Checked = True
             chkVäljundiMärgid.Checked = True : chkMarkSqna.Checked = True
-            ' print_into_file_sep stays 0, so the parsing branch below always runs. debug_level stays
+            ' viis stays 0, so the parsing branch below always runs. märgitud stays
             ' 1, so every lemma goes through getValtegaSqna.
-            Dim print_into_file_sep As Short = 0
-            Dim saikes0_size As Short = 0
-            Dim debug_level As Short = 1
+            Dim viis As Short = 0
+            Dim koodiKuju As Short = 0
+            Dim märgitud As Short = 1
 
             Dim algvorm_vv_pl_gr, algvorm_vv_sg_gr As String
             ' Both lists are wrapped in ';' so Contains(";" & name & ";") matches whole form names
@@ -207,7 +207,7 @@ Partial Public Class frmMain
                                 liik = pealiik
                             End If
                             vvvm8tete = String.Empty
-                            If debug_level = 1 Then
+                            If märgitud = 1 Then
                                 vvvm8tete = getValtegaSqna(vvv)
                             Else
                                 vvvm8tete = vvv
@@ -233,7 +233,7 @@ Partial Public Class frmMain
                                 morfotekst = String.Empty
                                 ' singular_info is added to arv and scales the size argument of
                                 ' paradigmaString below.
-                                Dim singular_info As Short = EstonianMorphology.leiaTyybid(word1, morfotekst, debug_level)
+                                Dim singular_info As Short = EstonianMorphology.leiaTyybid(word1, morfotekst, märgitud)
                                 arv = arv + singular_info
                                 If verhindex = String.Empty Then
                                     verhindex = EstonianMorphology.Trim0(morfotekst).Trim()
@@ -293,7 +293,7 @@ Partial Public Class frmMain
                                     If verh_sep = "?" Then klassid += verh_sep
                                 End If
 
-                                Dim p_size As Short = 110
+                                Dim tüübiSuurus As Short = 110
                                 Dim sõnaMuutevormid0 As Short
 
                                 ' paradigmaString writes into this 10000-character buffer of NUL
@@ -303,7 +303,7 @@ Partial Public Class frmMain
                                 ' skips this variant, with a line in the run's log.
                                 morfotekst = New String(Chr(0), 10000)
                                 Try
-                                    sõnaMuutevormid0 = EstonianMorphology.paradigmaString(word1, debug_level, saikes0_size, morfotekst, CShort(singular_info * p_size), print_into_file_sep)
+                                    sõnaMuutevormid0 = EstonianMorphology.paradigmaString(word1, märgitud, koodiKuju, morfotekst, CShort(singular_info * tüübiSuurus), viis)
                                 Catch ex As Exception
                                     ' Any failure of the engine call drops this variant: no forms are
                                     ' counted and no entry is written, and the log names the variant.
@@ -313,7 +313,7 @@ Partial Public Class frmMain
                                 morfotekst = EstonianMorphology.Trim0(morfotekst).Trim()
 
                                 muutvorme += sõnaMuutevormid0
-                                If print_into_file_sep = 0 Then
+                                If viis = 0 Then
                                     Dim sv_vi As Integer = 0
                                     If sõnaMuutevormid0 > 0 Then
                                         Dim predValues As SortedList = New SortedList()

@@ -157,9 +157,7 @@ Partial Public Class frmMain
             Me.chkVäljundiMärgid.Checked = False
             Me.chkMarkSqna.Checked = True
 
-            Dim ridaNo As Short = 0
-            Dim artNo As Short = 0
-            Dim sõnaNo As Short = 0
+            Dim märgitud As Short = 0
 
             Dim indeks As String
             Dim varRida() As String
@@ -275,7 +273,7 @@ Partial Public Class frmMain
                             mStr = mStr.Substring(mStr.LastIndexOfAny(liitEraldajad) + 1)
                             msksr = EstonianMorphology.StripAndFoldDiacritics(mStr)
                             Dim timur1 As String = String.Empty
-                            Dim sltLk As Short = EstonianMorphology.leiaTyybid(msksr, timur1, sõnaNo)
+                            EstonianMorphology.leiaTyybid(msksr, timur1, märgitud)
                             veel = EstonianMorphology.Trim0(timur1).Trim
                             ' A bare "#" is given the pair form so that the letter "#" ends up in
                             ' märk.

@@ -86,11 +86,11 @@ Partial Public Class frmMain
             chkSqnastikuga.Checked = True
             chkVäljundiMärgid.Checked = True
             chkMarkSqna.Checked = True
-            ' bitKõik = 0 selects the paradigm branch below, and shoPluss = 1 selects
+            ' viis = 0 selects the paradigm branch below, and märgitud = 1 selects
             ' getValtegaSqna.
-            Dim bitKõik As Short = 0
-            Dim lyhike As Short = 0
-            Dim shoPluss As Short = 1
+            Dim viis As Short = 0
+            Dim koodiKuju As Short = 0
+            Dim märgitud As Short = 1
             ' Both lists start and end with ";" so that Contains(";" & tag & ";") matches whole
             ' tags only. Their order sets the order of forms in the mv text.
             Dim strS6naliikegaM As String = ";ID;SgN;SgG;SgP;SgAdt;PlP;"
@@ -184,7 +184,7 @@ Partial Public Class frmMain
                                 flagTyyp = "+"
                             End If
                             strVormiSqna = String.Empty
-                            If shoPluss = 1 Then
+                            If märgitud = 1 Then
                                 strVormiSqna = getValtegaSqna(strVaste)
                             Else
                                 'yks tugevustaandeline "+", mis osutab käändevormile
@@ -212,7 +212,7 @@ Partial Public Class frmMain
                                 If ëVariant.Contains(";" & strVormike & ";") Then Continue For
                                 ëVariant = ëVariant & strVormike & ";"
                                 tyybid = String.Empty
-                                intTyyp = EstonianMorphology.leiaTyybid(strVormike, tyybid, shoPluss)
+                                intTyyp = EstonianMorphology.leiaTyybid(strVormike, tyybid, märgitud)
                                 ssh = ssh + intTyyp
                                 If strTüüp_ = String.Empty Then strTüüp_ = EstonianMorphology.Trim0(tyybid).Trim
 
@@ -269,8 +269,8 @@ Partial Public Class frmMain
                                         Next oneVariantv
                                     End If
                                 End If
-                                Dim intTugevus As Int16
-                                intTugevus = 110
+                                Dim tüübiSuurus As Int16
+                                tüübiSuurus = 110
                                 ' tyybid is reset to 10000 NUL characters before each
                                 ' paradigmaString call, so the leiaTyybid result is not carried
                                 ' over.
@@ -278,11 +278,11 @@ Partial Public Class frmMain
                                 Dim tyyp0 As Int16
                                 ' The strength argument is intTyyp times 110, for example 2 × 110
                                 ' = 220.
-                                tyyp0 = EstonianMorphology.paradigmaString(strVormike, shoPluss, lyhike, tyybid, intTyyp * intTugevus, bitKõik)
+                                tyyp0 = EstonianMorphology.paradigmaString(strVormike, märgitud, koodiKuju, tyybid, intTyyp * tüübiSuurus, viis)
                                 tyybid = EstonianMorphology.Trim0(tyybid).Trim
                                 paradigmaPikkus = paradigmaPikkus + tyyp0
 
-                                If bitKõik = 0 Then
+                                If viis = 0 Then
                                     Dim i0 As Integer = 0
                                     If tyyp0 > 0 Then
                                         Dim map1 As New Collections.SortedList
@@ -595,7 +595,7 @@ Partial Public Class frmMain
                                         mvgNode.InnerText = "000"
                                         GoTo LABELmg2
                                     End If
-                                ElseIf bitKõik = 1 Then
+                                ElseIf viis = 1 Then
                                 End If
                             Next strVormike
                         Next strVaste
