@@ -9,7 +9,7 @@ Partial Public Class frmMain
 
     Private Sub btnSyntees_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSyntees.Click
         Dim sqnaOld As String
-        Dim Valiknimi, sqna As String
+        Dim vormikood, sqna As String
         Dim sõned() As String
         Dim sqnaMuudetud As String
         Dim märgitud As Short
@@ -35,7 +35,7 @@ Partial Public Class frmMain
         End If
 
         Dim viis, koodiKuju As Short
-        Dim kktyp_lft As Integer
+        Dim vormeKokku As Integer
 
 
         viis = 0
@@ -43,9 +43,9 @@ Partial Public Class frmMain
 
 
         koodiKuju = (koodiKuju + 2) Mod 3
-        kktyp_lft = 0
+        vormeKokku = 0
         Dim sõnuKokku As Integer = 0
-        Dim kj As String = String.Empty
+        Dim tulemusTekst As String = String.Empty
 
 
         lvTulemus.Clear()
@@ -61,22 +61,22 @@ Partial Public Class frmMain
         Dim lvi As ListViewItem
 
         Dim puhver As New String(vbNullChar, 1024)
-        Dim eraldaja As String = ";"
-        Dim kaalutud_sqna As String = ";"
+        Dim nähtudSõned As String = ";"
+        Dim nähtudLemmad As String = ";"
 
         sõned = sqna.Split("|"c)
 
         For Each sõne As String In sõned
-            If eraldaja.Contains(";" & sõne & ";") Then Continue For
-            eraldaja &= sõne & ";"
+            If nähtudSõned.Contains(";" & sõne & ";") Then Continue For
+            nähtudSõned &= sõne & ";"
 
-            Dim ei_klapi As Integer
-            ei_klapi = sõne.LastIndexOf(" ")
-            If (ei_klapi > -1) Then
-                sõne = sõne.Substring(0, ei_klapi).Trim
+            Dim tühik As Integer
+            tühik = sõne.LastIndexOf(" ")
+            If (tühik > -1) Then
+                sõne = sõne.Substring(0, tühik).Trim
             End If
-            If kaalutud_sqna.Contains(";" & sõne & ";") Then Continue For
-            kaalutud_sqna &= sõne & ";"
+            If nähtudLemmad.Contains(";" & sõne & ";") Then Continue For
+            nähtudLemmad &= sõne & ";"
 
             puhver = String.Empty
             Dim paralleelid As Short = leiaTyybid(sõne, puhver, märgitud)
@@ -89,7 +89,7 @@ Partial Public Class frmMain
 
             r = paradigmaString(sõne, märgitud, koodiKuju, puhver, paralleelid * tüübiSuurus, viis)
             puhver = Trim0(puhver).Trim()
-            kktyp_lft += r
+            vormeKokku += r
 
             If (viis = 12) Then
                 Dim liikuv As String
@@ -112,52 +112,52 @@ Partial Public Class frmMain
                     End If
                 Next
                 liikuv = liikuv.Substring(0, liikuv.Length - 2)
-                kj = liikuv
+                tulemusTekst = liikuv
             ElseIf viis = 0 Then
 
-                Dim upUpLoop As Integer = 0
-                If (kj.Length > 0) Then
-                    kj &= vbCrLf & vbCrLf
+                Dim reaNr As Integer = 0
+                If (tulemusTekst.Length > 0) Then
+                    tulemusTekst &= vbCrLf & vbCrLf
                     lvTulemus.Items.Add("")
                 End If
-                kj &= sqnaOld & vbTab & "-----" & vbTab & sõne
+                tulemusTekst &= sqnaOld & vbTab & "-----" & vbTab & sõne
 
                 If (r > 0) Then
-                    Dim reaL() As String
+                    Dim väljad() As String
                     sõned = puhver.Split("|"c)
-                    For Each pik As String In sõned
-                        reaL = pik.Split(";"c)
+                    For Each paradigma As String In sõned
+                        väljad = paradigma.Split(";"c)
                         lvi = New ListViewItem("")
-                        Dim Lemma() As String = reaL(0).Split(","c)
+                        Dim päis() As String = väljad(0).Split(","c)
                         Dim valik As String
 
-                        valik = Lemma(0) & "_" & Lemma(1) & " var " & Lemma(2)
+                        valik = päis(0) & "_" & päis(1) & " var " & päis(2)
                         lvi.SubItems.Add(valik)
                         lvi.BackColor = Color.GreenYellow
                         lvTulemus.Items.Add(lvi)
 
-                        kj &= vbCrLf & "*** muuttüüp / declination type -- " & Lemma(0)
-                        kj &= " *** sõnaliik / part of speech -- " & Lemma(1)
-                        kj &= " *** variant " & Lemma(2)
+                        tulemusTekst &= vbCrLf & "*** muuttüüp / declination type -- " & päis(0)
+                        tulemusTekst &= " *** sõnaliik / part of speech -- " & päis(1)
+                        tulemusTekst &= " *** variant " & päis(2)
 
-                        For i = 1 To reaL.GetUpperBound(0)
-                            Dim rida As String = reaL(i)
-                            Valiknimi = rida.Substring(0, rida.IndexOf("=")).Trim
-                            kj &= vbCrLf & String.Format("{0,-10}", Valiknimi)
+                        For i = 1 To väljad.GetUpperBound(0)
+                            Dim rida As String = väljad(i)
+                            vormikood = rida.Substring(0, rida.IndexOf("=")).Trim
+                            tulemusTekst &= vbCrLf & String.Format("{0,-10}", vormikood)
 
-                            upUpLoop += 1
-                            lvi = New ListViewItem(upUpLoop)
-                            lvi.SubItems.Add(Valiknimi)
+                            reaNr += 1
+                            lvi = New ListViewItem(reaNr)
+                            lvi.SubItems.Add(vormikood)
 
-                            Dim sisei As String = rida.Substring(rida.IndexOf("=") + 1).Trim
-                            If sisei.Length = 0 Then sisei = "-,"
-                            Dim varLemma() As String = sisei.Split("~")
+                            Dim väärtus As String = rida.Substring(rida.IndexOf("=") + 1).Trim
+                            If väärtus.Length = 0 Then väärtus = "-,"
+                            Dim varLemma() As String = väärtus.Split("~")
                             Dim tulVar() As String = varLemma(0).Split(",")
 
                             Dim tulemus As String = tulVar(0)
                             Dim [variant] As String = tulVar(1)
 
-                            kj &= String.Format("{0} ({1})", tulemus, [variant])
+                            tulemusTekst &= String.Format("{0} ({1})", tulemus, [variant])
                             lvi.SubItems.Add(tulemus)
                             lvi.SubItems.Add([variant])
 
@@ -171,7 +171,7 @@ Partial Public Class frmMain
                                 Next
                                 tulemus = tulemus.Substring(1)
                                 [variant] = [variant].Substring(1)
-                                kj &= " ~ " + String.Format("{0} ({1})", tulemus, [variant])
+                                tulemusTekst &= " ~ " + String.Format("{0} ({1})", tulemus, [variant])
 
                                 lvi.SubItems.Add("~")
                                 lvi.SubItems.Add(tulemus)
@@ -181,7 +181,7 @@ Partial Public Class frmMain
                                 lvi.SubItems.Add("")
                                 lvi.SubItems.Add("")
                             End If
-                            lvi.SubItems.Add(slKäänded(Valiknimi))
+                            lvi.SubItems.Add(slKäänded(vormikood))
                             lvTulemus.Items.Add(lvi)
                         Next i
 
@@ -189,18 +189,18 @@ Partial Public Class frmMain
                 End If
 
             ElseIf viis = 1 Then
-                kj = sõne & vbTab & "-----" & vbTab & puhver
+                tulemusTekst = sõne & vbTab & "-----" & vbTab & puhver
             End If
 
         Next
 
-        txtTulemus.Text = kj & vbCrLf
+        txtTulemus.Text = tulemusTekst & vbCrLf
         txtTulemus.Select(0, 0)
         txtTulemus.ScrollToCaret()
 
         lvTulemus.AutoResizeColumns(System.Windows.Forms.ColumnHeaderAutoResizeStyle.ColumnContent)
 
-        slWorking.Text = "Süntees: """ & sqnaOld & """ (" & sqna & "): " & kktyp_lft & " vorm(i)."
+        slWorking.Text = "Süntees: """ & sqnaOld & """ (" & sqna & "): " & vormeKokku & " vorm(i)."
 
     End Sub
 
@@ -295,7 +295,7 @@ Partial Public Class frmMain
 
         tulemusTekst = sqnaOld
 
-        Dim ridadeKetaSummaTmp As Integer = 0
+        Dim variante As Integer = 0
         värvimärgis = False
 
         For Each andmeSõne In sisseAndmed.Split(vbCr)
@@ -306,8 +306,8 @@ Partial Public Class frmMain
             If (andmeSõne.StartsWith("IDENTSED read väljundis:")) Then Continue For
 
             If ((andmeSõne.IndexOf(" =") > 0) And (andmeSõne.IndexOf(" (") > 0) And (andmeSõne.IndexOf(" >") > 0) And (andmeSõne.IndexOf(" !") > 0)) Then
-                ridadeKetaSummaTmp += 1
-                lvi = New ListViewItem(ridadeKetaSummaTmp)
+                variante += 1
+                lvi = New ListViewItem(variante)
                 If (värvimärgis) Then lvi.BackColor = Color.Yellow
 
                 Dim analyysOsa() As String
@@ -342,8 +342,8 @@ Partial Public Class frmMain
                 End If
 
             ElseIf (andmeSõne.IndexOf(" %") > 0) And (andmeSõne.IndexOf(" )") > 0) And (andmeSõne.IndexOf(" <") > 0) And (andmeSõne.IndexOf(" ;") > 0) Then
-                ridadeKetaSummaTmp += 1
-                lvi = New ListViewItem(ridadeKetaSummaTmp)
+                variante += 1
+                lvi = New ListViewItem(variante)
                 If (värvimärgis) Then lvi.BackColor = Color.Yellow
 
                 Dim analyysOsa() As String
@@ -391,7 +391,7 @@ Partial Public Class frmMain
 
         lvTulemus.AutoResizeColumns(System.Windows.Forms.ColumnHeaderAutoResizeStyle.ColumnContent)
         slWorking.Text = "Analüüs: """ & sqnaOld & """: " & _
-             ridadeKetaSummaTmp & " variant(i)."
+             variante & " variant(i)."
 
     End Sub
 
@@ -503,7 +503,7 @@ Partial Public Class frmMain
         Dim tsp As TimeSpan
         Dim eri_sõnad As Int64 = 0
         Dim tähtedekoond As Int64 = 0
-        Dim analüü_v_s As SortedList
+        Dim kordusegaSõnad As SortedList
         Try
 
             If (liides = True) Then
@@ -518,14 +518,14 @@ Partial Public Class frmMain
 
             Dim sqnaOLD As String
             Dim liikuvFailiPositsioon As Int64 = -1
-            Dim kolon As Int64 = -1
+            Dim eelmineTühik As Int64 = -1
             Dim sqna As String
-            Dim ii As Int64
+            Dim tühik As Int64
 
-            ii = 0
+            tühik = 0
             sqna = String.Empty
 
-            Dim valjaMinemata As Boolean = False
+            Dim reaLõpus As Boolean = False
             Dim analüüsiKood As String
 
             Dim fil As New IO.FileInfo(inFile)
@@ -539,23 +539,23 @@ Partial Public Class frmMain
 
             analüüsiLubaSümbolid = 4096
             analüüsiAlusTagastus = New String(vbNullChar, analüüsiLubaSümbolid)
-            analüü_v_s = New SortedList
+            kordusegaSõnad = New SortedList
 
             While Not srfIN.EndOfStream
                 sqnaOLD = srfIN.ReadLine().Trim
                 sqnaOLD = Regex.Replace(sqnaOLD, "\s+", " ").Trim
-                valjaMinemata = False
+                reaLõpus = False
                 liikuvFailiPositsioon += sqnaOLD.Length
 
                 If (liides = True) Then ProgressBar.Value = CInt(100 * liikuvFailiPositsioon / txtMaxLen)
 
                 While True
-                    ii = sqnaOLD.IndexOf(" ", Integer.Parse(kolon + 1))
-                    If (ii = -1) Then
-                        sqna = sqnaOLD.Substring(kolon + 1)
-                        valjaMinemata = True
+                    tühik = sqnaOLD.IndexOf(" ", CInt(eelmineTühik + 1))
+                    If (tühik = -1) Then
+                        sqna = sqnaOLD.Substring(eelmineTühik + 1)
+                        reaLõpus = True
                     Else
-                        sqna = sqnaOLD.Substring(kolon + 1, ii - kolon - 1)
+                        sqna = sqnaOLD.Substring(eelmineTühik + 1, tühik - eelmineTühik - 1)
                     End If
                     If (sqna.Length > 0) Then
                         eri_sõnad += 1
@@ -571,8 +571,8 @@ Partial Public Class frmMain
                             analüüsiKood = Trim0(analüüsiAlusTagastus).Trim()
                             For Each väljundSõne As String In analüüsiKood.Split(vbCr)
                                 If (KordusSLst.ContainsKey(väljundSõne)) Then 'No duplicates !
-                                    If (analüü_v_s.ContainsKey(sqna) = False) Then
-                                        analüü_v_s.Add(sqna, 1)
+                                    If (kordusegaSõnad.ContainsKey(sqna) = False) Then
+                                        kordusegaSõnad.Add(sqna, 1)
                                     End If
                                 Else
                                     KordusSLst.Add(väljundSõne, 1)
@@ -600,9 +600,9 @@ Partial Public Class frmMain
                         srfOUT.WriteLine(sqna)
                         srfOUT.WriteLine(analüüsiKood & vbCrLf)
 
-                        kolon = ii
+                        eelmineTühik = tühik
                     End If
-                    If valjaMinemata = True Then Exit While
+                    If reaLõpus = True Then Exit While
 
                 End While
             End While
@@ -623,9 +623,9 @@ Partial Public Class frmMain
             txtTulemus.Text &= vbCrLf & "Analüüsitud " & eri_sõnad & " sõnavormi keskmise pikkusega " & String.Format("{0:F1} tähte sõnavormis.", tähtedekoond / eri_sõnad)
             txtTulemus.Text &= vbCrLf & "Aega kulus " & String.Format("{0}h, {1}m, {2}s", tsp.Hours, tsp.Minutes, tsp.Seconds) & String.Format(" ({0:F1} sõnavormi sekundis).", eri_sõnad / tsp.TotalSeconds)
 
-            If analüü_v_s.Count > 0 Then
+            If kordusegaSõnad.Count > 0 Then
                 txtTulemus.Text &= vbCrLf & vbCrLf & "IDENTSED analüüsi väljundi read olid sõnades:"
-                For Each analüüsiSõna As String In analüü_v_s.Keys
+                For Each analüüsiSõna As String In kordusegaSõnad.Keys
                     txtTulemus.Text &= vbCrLf & analüüsiSõna
                 Next
             End If
