@@ -13,13 +13,13 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub saveToXML(inFile As String, outFile As String, encCPNr As Integer)
 
-        Dim dgsFileSize As Long
-        Dim encMy As Encoding
+        Dim failiSuurus As Long
+        Dim kodeering As Encoding
         Dim outText As String
         Dim allPars As String
 
-        Dim paraAlgus As DateTime
-        paraAlgus = Now()
+        Dim algus As DateTime
+        algus = Now()
 
         ' The form stays disabled until the run ends; the size check re-enables it before leaving.
         Enabled = False
@@ -30,24 +30,24 @@ Partial Public Class frmMain
 
         ' alates 2.3 loen tervikuna ja lause jagan tükkideks (ka sellisteks, nagu "No." ja tekst lisatakse kohe alguses (loogiline vaheldus))
         Dim lnTeksti As String
-        Dim lgNr As Integer
-        Dim srts As SortedList
-        Dim lsTkid() As String
-        Dim slE2lik As Short '' e - eraldaja, l - list, 2l - 2-liikmeline list, o - objekt
-        Dim slJ2rg As Integer ' j - järgmine, rg - rida
-        Dim eOttu As Integer ' eraldaja otsinguks vajaminev
-        Dim stj As Integer ' sõnavormi tükkide sisemine järjekorranumber (index)
-        Dim stPikkus As Short
-        Dim vLsiNimi As String
+        Dim lõike As Integer
+        Dim kordusegaSõnad As SortedList
+        Dim lauseTükid() As String
+        Dim täheNr As Short
+        Dim tükiNr As Integer
+        Dim sõnaNr As Integer
+        Dim sõnu As Integer
+        Dim puhvriPikkus As Short
+        Dim lauseTükk As String
         Dim sfReader As StreamReader = Nothing
-        Dim lstPikkus As Integer
-        Dim lstLugeda As Integer
-        Dim nUlt As TimeSpan
-        Dim ExcLgTüüp As String
-        Dim ExcVorm As String
+        Dim tekstiPikkus As Integer
+        Dim loetud As Integer
+        Dim kestus As TimeSpan
+        Dim analüüs As String
+        Dim analüüsiPuhver As String
         Dim exc As System.Runtime.InteropServices.SEHException
-        Dim excErr As String
-        Dim nUrind As Integer
+        Dim veaPuhver As String
+        Dim lauseid As Integer
 
         Dim vormideArv As Integer
         vormideArv = 0
@@ -57,21 +57,21 @@ Partial Public Class frmMain
         ' The files are closed and the form enabled again even when the run fails.
         Dim otXML As Xml.XmlTextWriter = Nothing
         Try
-            Dim chkStr As New IO.FileInfo(inFile) ' failistik otse välja pikkus
-            dgsFileSize = chkStr.Length
+            Dim sisendFail As New IO.FileInfo(inFile) ' failistik otse välja pikkus
+            failiSuurus = sisendFail.Length
             ' 1073741824 bytes is 1 GiB. ReadToEnd loads the whole file into one string, so larger
             ' files are refused before the file is opened.
-            If dgsFileSize > 1073741824 Then '' 1 M = 1048576   1 G = 1073741824
+            If failiSuurus > 1073741824 Then '' 1 M = 1048576   1 G = 1073741824
                 ' Teeme MsgBox hoiatuse ja ei tee midagi -
                 MsgBox("Fail liiga suur, tükelda ( < 1 GB) osadeks!", MsgBoxStyle.Critical, "Teksti XML-väljund")
                 Enabled = True
                 Exit Sub
             End If
 
-            encMy = Encoding.GetEncoding(encCPNr)
+            kodeering = Encoding.GetEncoding(encCPNr)
 
             ' With byte order mark detection on, a byte order mark in the file overrides encCPNr.
-            sfReader = New StreamReader(inFile, encMy, True)
+            sfReader = New StreamReader(inFile, kodeering, True)
 
             otXML = New Xml.XmlTextWriter(outFile, Encoding.UTF8)
             With otXML
@@ -91,91 +91,91 @@ Partial Public Class frmMain
                 .WriteAttributeString("schemaVer", "1.0")
 
                 ' Vajalikud esilekutsuda
-                stPikkus = 4096
-                ExcVorm = New String(vbNullChar, stPikkus)
+                puhvriPikkus = 4096
+                analüüsiPuhver = New String(vbNullChar, puhvriPikkus)
 
                 allPars = sfReader.ReadToEnd()
                 ' Runs of CRLF become one, so blank lines give no empty paragraphs. Text with LF-only
                 ' line endings is not split and becomes a single paragraph.
                 allPars = System.Text.RegularExpressions.Regex.Replace(allPars, "(?:\r\n)+", vbCrLf)
-                srts = New SortedList
-                lstPikkus = allPars.Length
-                lstLugeda = 0
+                kordusegaSõnad = New SortedList
+                tekstiPikkus = allPars.Length
+                loetud = 0
 
                 ProgressBar.Value = ProgressBar.Minimum
 
-                lgNr = 0
-                nUrind = 0
-                stj = 0
+                lõike = 0
+                lauseid = 0
+                sõnu = 0
 
                 Dim jrgmise As Boolean
                 jrgmise = False
 
-                Dim valtud As SortedList
+                Dim sõnaRead As SortedList
 
                 For Each lnTeksti In System.Text.RegularExpressions.Regex.Split(allPars, vbCrLf)
                     If lnTeksti.Trim.Length > 0 Then
                         .WriteStartElement("P")
-                        lgNr += 1 '' loomulikult <P>
+                        lõike += 1 '' loomulikult <P>
                         ' lnTeksti = tühikutest ja tabulaatoritest puhastada
                         lnTeksti = System.Text.RegularExpressions.Regex.Replace(lnTeksti, "\s+", " ")
 
                         ' jagame lause tükkideks märkide järgi, veidi soengut märkides
-                        lsTkid = System.Text.RegularExpressions.Regex.Split(lnTeksti, "([\.\!\?]\s)")
+                        lauseTükid = System.Text.RegularExpressions.Regex.Split(lnTeksti, "([\.\!\?]\s)")
 
                         ' siin ainult lause sisu, iga tükk suunatakse analüsaatorisse juba
-                        For slJ2rg = 0 To lsTkid.GetUpperBound(0) Step 2
-                            vLsiNimi = String.Empty
-                            If lsTkid(slJ2rg).Length > 0 Then
+                        For tükiNr = 0 To lauseTükid.GetUpperBound(0) Step 2
+                            lauseTükk = String.Empty
+                            If lauseTükid(tükiNr).Length > 0 Then
                                 ' If the previous piece set jrgmise True, its <L> is still open and
                                 ' this piece continues the same sentence.
                                 If Not jrgmise Then
                                     .WriteStartElement("L")
-                                    nUrind += 1
+                                    lauseid += 1
                                 End If
 
-                                vLsiNimi = lsTkid(slJ2rg)
+                                lauseTükk = lauseTükid(tükiNr)
 
                                 ' liigendame trükimärgi (kui on) lauses
-                                If slJ2rg < lsTkid.GetUpperBound(0) Then
-                                    vLsiNimi += lsTkid(slJ2rg + 1)
+                                If tükiNr < lauseTükid.GetUpperBound(0) Then
+                                    lauseTükk += lauseTükid(tükiNr + 1)
                                 End If
-                                lstLugeda += vLsiNimi.Length
-                                ' Both counts are characters, but lstLugeda counts pieces after
+                                loetud += lauseTükk.Length
+                                ' Both counts are characters, but loetud counts pieces after
                                 ' whitespace was collapsed, so the bar can stop short of full; it is
                                 ' set full after the loop.
-                                ProgressBar.Value = 100.0 * lstLugeda / lstPikkus
+                                ProgressBar.Value = 100.0 * loetud / tekstiPikkus
 
                                 ' sõnavormi selekteerimine (splitimisega) - sõna võib olla taga või ees teiste märkidega
                                 ' (tavaliselt trükimärkidega) - ei tunne igat võimalikku diakriitikaga sümbolit
-                                Dim sv_s() As String
-                                sv_s = System.Text.RegularExpressions.Regex.Split(vLsiNimi, "(\s)")
+                                Dim sõnaTükid() As String
+                                sõnaTükid = System.Text.RegularExpressions.Regex.Split(lauseTükk, "(\s)")
 
                                 ' iga sõnavormi analüüsitud väljundi parsimine vahi lõikes
                                 Dim sonvorm, sv As String
-                                For eOttu = 0 To sv_s.GetUpperBound(0) Step 2
+                                For sõnaNr = 0 To sõnaTükid.GetUpperBound(0) Step 2
                                     sonvorm = String.Empty
                                     sv = String.Empty
-                                    If sv_s(eOttu).Length > 0 Then
-                                        sonvorm = sv_s(eOttu)
+                                    If sõnaTükid(sõnaNr).Length > 0 Then
+                                        sonvorm = sõnaTükid(sõnaNr)
                                         ' Only letters go into sv, so "(Tere," is analysed as "Tere".
                                         ' A token with no letters, such as a number, still gets an <S>
                                         ' holding only <t>.
-                                        For slE2lik = 0 To CShort(sonvorm.Length - 1)
-                                            If Char.IsLetter(sonvorm(CInt(slE2lik))) Then
-                                                sv += sonvorm(CInt(slE2lik))
+                                        For täheNr = 0 To CShort(sonvorm.Length - 1)
+                                            If Char.IsLetter(sonvorm(täheNr)) Then
+                                                sv += sonvorm(täheNr)
                                             End If
                                         Next
                                         ' trükimärgi liimine sõnavormi külge - trükimärgid jäävad lauses sõnadest eraldi
-                                        If eOttu < sv_s.GetUpperBound(0) Then
+                                        If sõnaNr < sõnaTükid.GetUpperBound(0) Then
                                             ' The following space is kept in sonvorm, so <t> under
                                             ' xml:space="preserve" reproduces the spacing of the
                                             ' collapsed line.
-                                            sonvorm += sv_s(eOttu + 1)
+                                            sonvorm += sõnaTükid(sõnaNr + 1)
                                         End If
 
                                         .WriteStartElement("S")
-                                        stj += 1
+                                        sõnu += 1
 
                                         If sv.Length > 0 Then ' on sõnavorm
                                             vormideArv += 1
@@ -184,28 +184,28 @@ Partial Public Class frmMain
                                             ' This overwrites only the start of the reused buffer and
                                             ' puts a null after the word, so leftover text from the
                                             ' previous call ends there. The last slot stays free
-                                            ' because analyys is given stPikkus - 1.
-                                            Mid$(ExcVorm, 1) = sv
-                                            Mid$(ExcVorm, sv.Length + 1, 1) = vbNullChar
-                                            valtud = New SortedList
+                                            ' because analyys is given puhvriPikkus - 1.
+                                            Mid$(analüüsiPuhver, 1) = sv
+                                            Mid$(analüüsiPuhver, sv.Length + 1, 1) = vbNullChar
+                                            sõnaRead = New SortedList
                                             Try
-                                                EstonianMorphology.analyys(ExcVorm, stPikkus - 1)
-                                                ExcLgTüüp = EstonianMorphology.Trim0(ExcVorm).Trim
+                                                EstonianMorphology.analyys(analüüsiPuhver, puhvriPikkus - 1)
+                                                analüüs = EstonianMorphology.Trim0(analüüsiPuhver).Trim
 
                                                 ' The analysis comes back as lines separated by CR.
-                                                ' valtud is new for each word, so a repeated line is
-                                                ' written once and the word is listed in srts for the
+                                                ' sõnaRead is new for each word, so a repeated line is
+                                                ' written once and the word is listed in kordusegaSõnad for the
                                                 ' final report.
                                                 For Each lRead As String In _
-                                                        ExcLgTüüp.Split(vbCr)
-                                                    If valtud.ContainsKey(lRead) Then ' kontroll identsete kohta, s.t. sama morfoloogiaga, aga erinev alg- ja lõpptrükimärgiga
+                                                        analüüs.Split(vbCr)
+                                                    If sõnaRead.ContainsKey(lRead) Then ' kontroll identsete kohta, s.t. sama morfoloogiaga, aga erinev alg- ja lõpptrükimärgiga
                                                         '' pool sõnavorme on identsed, poolel ainult märgid on erinevad (erisuste lisamine, sellest polegi morfoloogilist infot vaja)
                                                         '' mark only once
-                                                        If Not srts.ContainsKey(sv) Then
-                                                            srts.Add(sv, 1)
+                                                        If Not kordusegaSõnad.ContainsKey(sv) Then
+                                                            kordusegaSõnad.Add(sv, 1)
                                                         End If
                                                     Else
-                                                        valtud.Add(lRead, 1)
+                                                        sõnaRead.Add(lRead, 1)
                                                         ' kuna on leitud omaette eri vormid, siis suruda need outXML-sse >>>> write XML
                                                         lRead = Regex.Replace(lRead, "\s+", " ").Trim
                                                         ' Lines starting with "#" produce no <mg>. A line
@@ -247,9 +247,9 @@ Partial Public Class frmMain
                                                     End If
                                                 Next lRead
                                             Catch exc
-                                                excErr = New String(vbNullChar, stPikkus)
-                                                EstonianMorphology.getExceptionData(excErr)
-                                                outText = "Analüüsi võimetus: '" + sv + "'; " + exc.GetType.Name + ": " + exc.Message + ", data='" + EstonianMorphology.Trim0(excErr) + "'"
+                                                veaPuhver = New String(vbNullChar, puhvriPikkus)
+                                                EstonianMorphology.getExceptionData(veaPuhver)
+                                                outText = "Analüüsi võimetus: '" + sv + "'; " + exc.GetType.Name + ": " + exc.Message + ", data='" + EstonianMorphology.Trim0(veaPuhver) + "'"
                                                 txtTulemus.Text += vbNewLine + outText + vbNewLine
                                                 EstonianMorphology.ana_reset()
                                             Catch ex As Exception
@@ -262,18 +262,18 @@ Partial Public Class frmMain
                                     End If
                                 Next
                                 ' trükimärgi järgi jagamise lahutamine, JUHUL.., kui edasi tuleb lause, seega vaja seda kontrollida või mitte
-                                If slJ2rg < lsTkid.GetUpperBound(0) Then
-                                    ' Whenever slJ2rg is below the upper bound, slJ2rg+2 also exists,
+                                If tükiNr < lauseTükid.GetUpperBound(0) Then
+                                    ' Whenever tükiNr is below the upper bound, tükiNr+2 also exists,
                                     ' because a capture split always yields a piece after each
                                     ' delimiter, possibly an empty one.
-                                    If lsTkid(slJ2rg + 1).StartsWith(".") Then
-                                        If lsTkid(slJ2rg + 2).Length > 0 Then
-                                            If System.Char.IsLower(lsTkid(slJ2rg + 2)(0)) Then ' kui suur, siis algab lause
+                                    If lauseTükid(tükiNr + 1).StartsWith(".") Then
+                                        If lauseTükid(tükiNr + 2).Length > 0 Then
+                                            If System.Char.IsLower(lauseTükid(tükiNr + 2)(0)) Then ' kui suur, siis algab lause
                                                 jrgmise = True
                                             Else
                                                 ' järgmine tükk on täht - KUI eelmine on punkt, siis pole veel punkt vaja jagada
                                                 ' sarnaselt: Ott T.; siis on ka "Dr. Prof." jne. - ei ole lause, kui järgnev täht on suur ja esimene täht on suur(tud)
-                                                If System.Text.RegularExpressions.Regex.IsMatch(vLsiNimi, "(\p{Lu}\p{Ll}{0,3}\.)+\s$") Then
+                                                If System.Text.RegularExpressions.Regex.IsMatch(lauseTükk, "(\p{Lu}\p{Ll}{0,3}\.)+\s$") Then
                                                     jrgmise = True
                                                 Else
                                                     ' järgmine tükk on täht - SUUR - ja lause lõpetatud
@@ -296,7 +296,7 @@ Partial Public Class frmMain
                                 End If
                             End If
 
-                        Next slJ2rg
+                        Next tükiNr
                         .WriteEndElement() ' </P>
                     End If
                 Next
@@ -310,22 +310,22 @@ Partial Public Class frmMain
             Enabled = True
         End Try
 
-        nUlt = Now().Subtract(paraAlgus)
+        kestus = Now().Subtract(algus)
         ' With no words, 0 / 0 is Double division and prints as NaN. TimeSpan.Hours drops whole
         ' days.
         txtTulemus.Text += vbNewLine + "Analüüsitud " + CStr(vormideArv) + _
             " sõnavormi keskmise pikkusega " + String.Format("{0:F1} tähte sõnavormis.", vormiPikkusSumma / vormideArv)
         txtTulemus.Text += vbNewLine + "Aega kulus " + _
-            String.Format("{0}h, {1}m, {2}s", nUlt.Hours, nUlt.Minutes, nUlt.Seconds) + _
-            String.Format("; ({0:F1} sõnavormi sekundis).", vormideArv / nUlt.TotalSeconds)
-        txtTulemus.Text += vbNewLine + String.Format("XML: {0} lõiku, {1} lauset, {2} sõna.", lgNr, nUrind, stj) + vbNewLine
-        If srts.Count > 0 Then
+            String.Format("{0}h, {1}m, {2}s", kestus.Hours, kestus.Minutes, kestus.Seconds) + _
+            String.Format("; ({0:F1} sõnavormi sekundis).", vormideArv / kestus.TotalSeconds)
+        txtTulemus.Text += vbNewLine + String.Format("XML: {0} lõiku, {1} lauset, {2} sõna.", lõike, lauseid, sõnu) + vbNewLine
+        If kordusegaSõnad.Count > 0 Then
             txtTulemus.Text += vbNewLine + "IDENTSED analüüsi väljundi read olid sõnades:"
-            For Each voti As String In srts.Keys
+            For Each voti As String In kordusegaSõnad.Keys
                 txtTulemus.Text += vbNewLine + voti
             Next
         End If
-        MsgBox("OK..." + vbNewLine + String.Format("{0}h, {1}m, {2}s", nUlt.Hours, nUlt.Minutes, nUlt.Seconds))
+        MsgBox("OK..." + vbNewLine + String.Format("{0}h, {1}m, {2}s", kestus.Hours, kestus.Minutes, kestus.Seconds))
 
         ProgressBar.Value = ProgressBar.Minimum
         txtTulemus.Focus()
@@ -378,10 +378,10 @@ Partial Public Class frmMain
         sqna = txtSqnaOld.Text.Trim
         If sqna.Length = 0 Then Exit Sub
         slWorking.Text = String.Empty
-        Dim kgSqns As String
-        kgSqns = Regex.Replace(sqna, EstonianMorphology.mitteTähedPtrn, String.Empty)
-        Dim vg As String
-        vg = getValtegaSqna(kgSqns)
+        Dim puhasSõna As String
+        puhasSõna = Regex.Replace(sqna, EstonianMorphology.mitteTähedPtrn, String.Empty)
+        Dim vältega As String
+        vältega = getValtegaSqna(puhasSõna)
         lvTulemus.Clear()
         lvTulemus.Columns.Add("Nr")
         lvTulemus.Columns.Add("Lemma")
@@ -390,54 +390,54 @@ Partial Public Class frmMain
         Dim iIndeks As Integer
         iIndeks = 0
         Dim lvL As ListViewItem
-        Dim sAlues As Integer
-        Dim nElem() As String
+        Dim tühik As Integer
+        Dim osad() As String
         Dim sLemma As String
-        Dim tComb As String
-        Dim cLiid() As String
-        Dim allinT As String
-        Dim tGrg As String
+        Dim tüübid As String
+        Dim tüübiosad() As String
+        Dim muuttüübid As String
+        Dim sõnaliigid As String
         Dim väljundTekst As String
-        väljundTekst = sqna + vbNewLine + vg '' sisend esiteoseks
+        väljundTekst = sqna + vbNewLine + vältega '' sisend esiteoseks
         ' Variants are separated by "|". In each one, the text after the last space holds the type
         ' codes and the text before it is the lemma.
-        For Each lemma As String In vg.Split("|"c)
+        For Each lemma As String In vältega.Split("|"c)
             iIndeks += 1
             lvL = New ListViewItem(iIndeks)
             sLemma = lemma
-            tComb = String.Empty
-            sAlues = lemma.LastIndexOf(" ")
-            If sAlues > -1 Then
-                sLemma = lemma.Substring(0, sAlues).Trim
-                tComb = lemma.Substring(sAlues + 1).Trim
+            tüübid = String.Empty
+            tühik = lemma.LastIndexOf(" ")
+            If tühik > -1 Then
+                sLemma = lemma.Substring(0, tühik).Trim
+                tüübid = lemma.Substring(tühik + 1).Trim
             End If
             lvL.SubItems.Add(sLemma)
             ' A variant without a space gets only the Nr and Lemma columns.
-            If sAlues > -1 Then
-                cLiid = tComb.Split(parTüübiEraldajad)
-                allinT = String.Empty
-                tGrg = String.Empty
+            If tühik > -1 Then
+                tüübiosad = tüübid.Split(parTüübiEraldajad)
+                muuttüübid = String.Empty
+                sõnaliigid = String.Empty
                 ' Each part needs an "_". The code before it joins the Muuttüüp column, separated
                 ' by "~" if the whole tail holds "~", otherwise by "?" if it holds "?", and with
-                ' no separator if it holds neither. The code after it is added once to tGrg.
-                For Each eLiide As String In cLiid
-                    nElem = eLiide.Split("_"c)
-                    If allinT.Length > 0 Then
-                        If tComb.IndexOf("~") > -1 Then
-                            allinT += "~"
-                        ElseIf tComb.IndexOf("?") > -1 Then
-                            allinT += "?"
+                ' no separator if it holds neither. The code after it is added once to sõnaliigid.
+                For Each tüübiosa As String In tüübiosad
+                    osad = tüübiosa.Split("_"c)
+                    If muuttüübid.Length > 0 Then
+                        If tüübid.IndexOf("~") > -1 Then
+                            muuttüübid += "~"
+                        ElseIf tüübid.IndexOf("?") > -1 Then
+                            muuttüübid += "?"
                         End If
                     End If
-                    allinT += nElem(0)
-                    ' Contains tests substrings, so a code already inside tGrg as part of a longer
-                    ' code is not added again.
-                    If Not tGrg.Contains(nElem(1)) Then
-                        tGrg += nElem(1)
+                    muuttüübid += osad(0)
+                    ' Contains tests substrings, so a code already inside sõnaliigid as part of a
+                    ' longer code is not added again.
+                    If Not sõnaliigid.Contains(osad(1)) Then
+                        sõnaliigid += osad(1)
                     End If
                 Next
-                lvL.SubItems.Add(allinT)
-                lvL.SubItems.Add(getSõnaLiik(tGrg))
+                lvL.SubItems.Add(muuttüübid)
+                lvL.SubItems.Add(getSõnaLiik(sõnaliigid))
             End If
             lvTulemus.Items.Add(lvL)
         Next
@@ -451,13 +451,13 @@ Partial Public Class frmMain
         sqna = txtSqnaOld.Text.Trim
         If sqna.Length = 0 Then Exit Sub
         slWorking.Text = String.Empty
-        Dim kgSqns As String
-        kgSqns = Regex.Replace(sqna, EstonianMorphology.mitteTähedPtrn, String.Empty)
+        Dim puhasSõna As String
+        puhasSõna = Regex.Replace(sqna, EstonianMorphology.mitteTähedPtrn, String.Empty)
 
         Dim sBuff As String
         Dim ret As Integer
         sBuff = New String(vbNullChar, 1024)
-        ret = EstonianMorphology.silbitus(kgSqns, sBuff)
+        ret = EstonianMorphology.silbitus(puhasSõna, sBuff)
         Dim resLine As String
         resLine = EstonianMorphology.Trim0(sBuff).Trim
 
@@ -469,23 +469,23 @@ Partial Public Class frmMain
         Dim iIndeks As Integer
         iIndeks = 0
         Dim lvL As ListViewItem
-        Dim parTkid() As String
-        Dim alleinT As String
+        Dim väljad() As String
+        Dim tulemusTekst As String
 
-        alleinT = sqna
+        tulemusTekst = sqna
         ' Each "|" entry must hold three ";"-separated fields: syllabified form, syllable count
         ' and letter count.
-        For Each sonje As String In resLine.Split("|"c)
-            alleinT += vbNewLine + sonje
+        For Each silbiVariant As String In resLine.Split("|"c)
+            tulemusTekst += vbNewLine + silbiVariant
             iIndeks += 1
             lvL = New ListViewItem(iIndeks)
-            parTkid = sonje.Split(";"c)
-            lvL.SubItems.Add(parTkid(0))
-            lvL.SubItems.Add(parTkid(1))
-            lvL.SubItems.Add(parTkid(2))
+            väljad = silbiVariant.Split(";"c)
+            lvL.SubItems.Add(väljad(0))
+            lvL.SubItems.Add(väljad(1))
+            lvL.SubItems.Add(väljad(2))
             lvTulemus.Items.Add(lvL)
         Next
-        txtTulemus.Text = alleinT + vbNewLine
+        txtTulemus.Text = tulemusTekst + vbNewLine
         lvTulemus.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)
         slWorking.Text = "Silbitus: """ + sqna + """: " + resLine + ", " + CStr(ret) + " variant(i)."
     End Sub
