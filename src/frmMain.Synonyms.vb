@@ -9,12 +9,11 @@ Partial Public Class frmMain
         Dim words() As String
         Dim syl As Integer
         Dim sõnaArendatud As String
-        Dim käändumatu As String = String.Empty
         Dim tagastus As String
 
         Dim tüvi As String
-        Dim rc, sçhlast As Integer
-        Dim apost As Integer
+        Dim koht As Integer
+        Dim plussKoht As Integer
 
         ' Entities such as "&amp;" are removed first; after the next step strips "&" and ";",
         ' their letters would stay glued to the word.
@@ -30,27 +29,22 @@ Partial Public Class frmMain
         words = Split(tagastus, vbCrLf)
         ReDim fstAnalyysiDetailid(words.GetUpperBound(0))
         For x As Integer = 0 To words.GetUpperBound(0)
-            '///// otsime sõna lõpust syno info
             tüvi = words(x).Trim()
-            käändumatu = ""
-            rc = tüvi.LastIndexOf("_")
-            If rc > -1 Then käändumatu = tüvi.Substring(rc + 1).Trim()
-            '////
             If tüvi.StartsWith("# -") Then
                 ' syl is never reset, so once a "# -" line appears, every later line gets the
                 ' compound handling.
                 syl = 1
             End If
             '///// otsime esimest sünonüümi
-            sçhlast = tüvi.IndexOf("(ID  >")
-            If sçhlast > -1 Then
+            koht = tüvi.IndexOf("(ID  >")
+            If koht > -1 Then
                 ' 6 is the length of "(ID  >"; the value runs up to the next "!".
-                synID = tüvi.Substring(sçhlast + 6)
+                synID = tüvi.Substring(koht + 6)
                 synID = synID.Substring(0, synID.IndexOf("!")).Trim()
                 'lemma otsimise parandus sidekriipsu juhtudel
                 If (syl = 1 Or synID.IndexOf("+") > -1) AndAlso sõnaArendatud = synID.Replace("+", String.Empty) Then
-                    apost = synID.LastIndexOf("+")
-                    If apost > -1 Then synID = synID.Substring(apost)
+                    plussKoht = synID.LastIndexOf("+")
+                    If plussKoht > -1 Then synID = synID.Substring(plussKoht)
                 End If
                 If synID.LastIndexOf("-") > -1 Then
                     ' With a hyphen, only the part after the last hyphen is kept, marked with "+",
@@ -62,14 +56,14 @@ Partial Public Class frmMain
                 fstAnalyysiDetailid(sp) = synID
             End If
             ' otsime nimetavat (ainsuse)
-            sçhlast = tüvi.IndexOf("(SgN  >")
-            If sçhlast > -1 Then
-                synID = tüvi.Substring(sçhlast + 7)
+            koht = tüvi.IndexOf("(SgN  >")
+            If koht > -1 Then
+                synID = tüvi.Substring(koht + 7)
                 synID = synID.Substring(0, synID.IndexOf("!")).Trim()
                 'lemma otsimise parandus sidekriipsu juhtudel
                 If syl = 1 AndAlso sõnaArendatud = synID.Replace("+", String.Empty) Then
-                    apost = synID.LastIndexOf("+")
-                    If apost > -1 Then synID = synID.Substring(apost)
+                    plussKoht = synID.LastIndexOf("+")
+                    If plussKoht > -1 Then synID = synID.Substring(plussKoht)
                 End If
                 If synID.LastIndexOf("-") > -1 Then
                     synID = "+" & synID.Substring(synID.LastIndexOf("-") + 1).Trim()
@@ -79,14 +73,14 @@ Partial Public Class frmMain
                 fstAnalyysiDetailid(sp) = synID
             End If
             ' otsime nimetavat (mitmuse)
-            sçhlast = tüvi.IndexOf("(PlN  >")
-            If sçhlast > -1 Then
-                synID = tüvi.Substring(sçhlast + 7)
+            koht = tüvi.IndexOf("(PlN  >")
+            If koht > -1 Then
+                synID = tüvi.Substring(koht + 7)
                 synID = synID.Substring(0, synID.IndexOf("!")).Trim()
                 'lemma otsimise parandus sidekriipsu juhtudel
                 If syl = 1 Then
-                    apost = synID.LastIndexOf("+")
-                    If apost > -1 Then synID = synID.Substring(apost)
+                    plussKoht = synID.LastIndexOf("+")
+                    If plussKoht > -1 Then synID = synID.Substring(plussKoht)
                 End If
                 If synID.LastIndexOf("-") > -1 Then
                     synID = "+" & synID.Substring(synID.LastIndexOf("-") + 1).Trim()
@@ -97,14 +91,14 @@ Partial Public Class frmMain
                 sp += 1
                 fstAnalyysiDetailid(sp) = synID
             End If
-            sçhlast = tüvi.IndexOf("(Sup  >")
-            If sçhlast > -1 Then
-                synID = tüvi.Substring(sçhlast + 7)
+            koht = tüvi.IndexOf("(Sup  >")
+            If koht > -1 Then
+                synID = tüvi.Substring(koht + 7)
                 synID = synID.Substring(0, synID.IndexOf("!")).Trim()
                 'lemma otsimise parandus sidekriipsu juhtudel
                 If syl = 1 Then
-                    apost = synID.LastIndexOf("+")
-                    If apost > -1 Then synID = synID.Substring(apost)
+                    plussKoht = synID.LastIndexOf("+")
+                    If plussKoht > -1 Then synID = synID.Substring(plussKoht)
                 End If
                 If tüvi.StartsWith("?") Then synID = "?" & synID
                 sp += 1
