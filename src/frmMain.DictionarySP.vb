@@ -96,12 +96,12 @@ Partial Public Class frmMain
         Dim baName As String = xmlFile.Substring(0, xmlFile.LastIndexOf("."))
 
         Dim dictCode As String = String.Empty
-        Dim defDicCode As String = String.Empty
+        Dim defPrefix As String = String.Empty
         Dim defNSUrl As String = String.Empty
         Dim defXmlDoc As New XmlDocument
         defXmlDoc.XmlResolver = Nothing
         defXmlDoc.Load(mvFile)
-        defDicCode = defXmlDoc.DocumentElement.Prefix
+        defPrefix = defXmlDoc.DocumentElement.Prefix
         defNSUrl = defXmlDoc.DocumentElement.NamespaceURI
 
         ' The dictionary code is the last segment of the namespace URI, padded to three
@@ -191,7 +191,7 @@ Partial Public Class frmMain
             Dim sl As String
 
             Dim emptyEl As XmlElement
-            Dim mEmptyEl As XmlElement
+            Dim mElem As XmlElement
 
             Dim liitEraldajad() As Char = {"+"c, "-"c, "¤"c, " "c}
 
@@ -206,8 +206,8 @@ Partial Public Class frmMain
                 baseName = xmlFile.Substring(0, xmlFile.LastIndexOf("."))
                 ' These attributes belong to this document and are cloned on every use, because one
                 ' attribute node can be attached to only one element.
-                everyAttrV = DirectCast(xmlDoc.CreateNode(XmlNodeType.Attribute, defDicCode, "ge", defNSUrl), XmlAttribute)
-                startAttrV = DirectCast(xmlDoc.CreateNode(XmlNodeType.Attribute, defDicCode, "h", defNSUrl), XmlAttribute)
+                everyAttrV = DirectCast(xmlDoc.CreateNode(XmlNodeType.Attribute, defPrefix, "ge", defNSUrl), XmlAttribute)
+                startAttrV = DirectCast(xmlDoc.CreateNode(XmlNodeType.Attribute, defPrefix, "h", defNSUrl), XmlAttribute)
                 startAttrV.Value = "|"
 
                 ' The three passes remove elements with no content, elements with only whitespace, and
@@ -247,10 +247,10 @@ Partial Public Class frmMain
                 ' Only the direct text children are joined, so text inside nested markup is ignored.
                 ' Headwords ending in ":" or "~" are skipped.
                 SLs = xmlDoc.DocumentElement.SelectNodes(".//p:m | .//p:ml", nmGr)
-                For Each mEmptyEl In SLs
+                For Each mElem In SLs
                     Dim mStr As String = String.Empty
                     Dim mNode As XmlNode
-                    For Each mNode In mEmptyEl.SelectNodes("text()", nmGr)
+                    For Each mNode In mElem.SelectNodes("text()", nmGr)
                         mStr &= mNode.InnerText
                     Next
                     mStr = mStr.Trim
@@ -272,9 +272,9 @@ Partial Public Class frmMain
                             ' down see that part.
                             mStr = mStr.Substring(mStr.LastIndexOfAny(liitEraldajad) + 1)
                             msksr = EstonianMorphology.StripAndFoldDiacritics(mStr)
-                            Dim timur1 As String = String.Empty
-                            EstonianMorphology.leiaTyybid(msksr, timur1, märgitud)
-                            veel = EstonianMorphology.Trim0(timur1).Trim
+                            Dim tüübiPuhver As String = String.Empty
+                            EstonianMorphology.leiaTyybid(msksr, tüübiPuhver, märgitud)
+                            veel = EstonianMorphology.Trim0(tüübiPuhver).Trim
                             ' A bare "#" is given the pair form so that the letter "#" ends up in
                             ' märk.
                             If veel = "#" Then veel = "##_#"
@@ -311,7 +311,7 @@ Partial Public Class frmMain
                         ' m and ml sit two levels below the group element. New tags go before the
                         ' first listed sibling; if none is found, InsertBefore with Nothing appends
                         ' them at the end.
-                        Dim gElem As XmlElement = DirectCast(mEmptyEl.ParentNode.ParentNode, XmlElement)
+                        Dim gElem As XmlElement = DirectCast(mElem.ParentNode.ParentNode, XmlElement)
                         Dim gLokElem As XmlElement = Nothing
                         If gElem.LocalName = "mg" Then
                             gLokElem = DirectCast(gElem.SelectSingleNode("p:mtg | p:cn2 | p:dg | p:qsg | p:kom_k | p:mvt | p:lvt", nmGr), XmlElement)
@@ -327,20 +327,20 @@ Partial Public Class frmMain
                         everyAttrV.Value = "g"
                         If slNodes.Count = 0 Then
                             For sl_idx As Integer = 0 To märk.Length - 1
-                                slNode = DirectCast(gElem.InsertBefore(xmlDoc.CreateNode(XmlNodeType.Element, defDicCode, "sl", defNSUrl), gLokElem), XmlElement)
-                                Dim sl_die As String = märk(sl_idx)
-                                If sl_die = "#" And (gElem.LocalName = "mg" And msksr.EndsWith("d")) Then
-                                    sl_die = "S"
-                                ElseIf sl_die = "#" And (gElem.LocalName = "t" And mStr.EndsWith("#d")) Then
-                                    sl_die = "S"
+                                slNode = DirectCast(gElem.InsertBefore(xmlDoc.CreateNode(XmlNodeType.Element, defPrefix, "sl", defNSUrl), gLokElem), XmlElement)
+                                Dim täht As String = märk(sl_idx)
+                                If täht = "#" And (gElem.LocalName = "mg" And msksr.EndsWith("d")) Then
+                                    täht = "S"
+                                ElseIf täht = "#" And (gElem.LocalName = "t" And mStr.EndsWith("#d")) Then
+                                    täht = "S"
                                 End If
-                                slNode.InnerText = sl_die
+                                slNode.InnerText = täht
 
                                 slNode.SetAttributeNode(DirectCast(everyAttrV.Clone, XmlAttribute))
                             Next
                         Else
                             Dim sllName As String = "sl2"
-                            Dim old_rem As Boolean = False
+                            Dim vastuolu As Boolean = False
                             For sl_idx As Integer = 0 To märk.Length - 1
                                 If gElem.SelectSingleNode("p:sl[. = '" & märk(sl_idx) & "']", nmGr) Is Nothing Then
                                     ' These tests compare the whole märk string, so the exceptions
@@ -369,24 +369,24 @@ Partial Public Class frmMain
                                             aElem.InnerText = "G"
                                             aElem.SetAttributeNode(DirectCast(everyAttrV.Clone, XmlAttribute))
                                         Else
-                                            old_rem = True
+                                            vastuolu = True
                                         End If
                                     Else
                                         ' The first unexplained tag ends the scan. The A/G case above
                                         ' does not exit, so scanning continues after it.
-                                        old_rem = True
+                                        vastuolu = True
                                         Exit For
                                     End If
                                 End If
                             Next
-                            If old_rem Then
+                            If vastuolu Then
                                 everyAttrV.Value = "e"
                                 For Each slNode In gElem.SelectNodes("p:sl", nmGr)
                                     slNode.SetAttributeNode(DirectCast(everyAttrV.Clone, XmlAttribute))
                                 Next
 
                                 For sl_idx As Integer = 0 To märk.Length - 1
-                                    slNode = DirectCast(gElem.InsertBefore(xmlDoc.CreateNode(XmlNodeType.Element, defDicCode, sllName, defNSUrl), gLokElem), XmlElement)
+                                    slNode = DirectCast(gElem.InsertBefore(xmlDoc.CreateNode(XmlNodeType.Element, defPrefix, sllName, defNSUrl), gLokElem), XmlElement)
                                     slNode.InnerText = märk(sl_idx)
                                     ' h="|" marks tags that belong to a headword with several
                                     ' alternatives.
