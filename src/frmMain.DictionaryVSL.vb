@@ -190,12 +190,12 @@ Partial Public Class frmMain
                                 'yks tugevustaandeline "+", mis osutab käändevormile
                                 strVormiSqna = strVaste
                             End If
-                            Dim ëVormiSqna, ëVariant As String
-                            ëVormiSqna = ";"
-                            ëVariant = ";"
+                            Dim nähtudVormid, nähtudVariandid As String
+                            nähtudVormid = ";"
+                            nähtudVariandid = ";"
                             For Each strVormike In strVormiSqna.Split("|"c)
-                                If ëVormiSqna.Contains(";" & strVormike & ";") Then Continue For
-                                ëVormiSqna = ëVormiSqna & strVormike & ";"
+                                If nähtudVormid.Contains(";" & strVormike & ";") Then Continue For
+                                nähtudVormid = nähtudVormid & strVormike & ";"
                                 strTüüp_ = String.Empty
                                 Dim intIndex As Integer
                                 ' Text after the last space is taken as the type code. For
@@ -209,8 +209,8 @@ Partial Public Class frmMain
 
                                 ' Deduplicates on the form without its code, so for a form listed
                                 ' with two codes only the first is used.
-                                If ëVariant.Contains(";" & strVormike & ";") Then Continue For
-                                ëVariant = ëVariant & strVormike & ";"
+                                If nähtudVariandid.Contains(";" & strVormike & ";") Then Continue For
+                                nähtudVariandid = nähtudVariandid & strVormike & ";"
                                 tyybid = String.Empty
                                 intTyyp = EstonianMorphology.leiaTyybid(strVormike, tyybid, märgitud)
                                 ssh = ssh + intTyyp
@@ -239,8 +239,8 @@ Partial Public Class frmMain
                                         flagLibamine = True
                                     End If
                                 End If
-                                Dim sarnane, eersnane, strBaasvariant As String
-                                eersnane = String.Empty : sarnane = String.Empty : strBaasvariant = String.Empty
+                                Dim sõnaliigid, koodid, strBaasvariant As String
+                                koodid = String.Empty : sõnaliigid = String.Empty : strBaasvariant = String.Empty
                                 ' Builds the word-kind string from each code part after its first
                                 ' "_", adding a part only if it is not already contained. For
                                 ' example, "22_S~23_S" gives "S". A part without "_" is taken
@@ -253,8 +253,8 @@ Partial Public Class frmMain
                                         tüübiosad = strTüüp_.Split("~"c)
                                         For Each oneVariantv In tüübiosad
                                             variantsona = oneVariantv.Substring(oneVariantv.IndexOf("_") + 1)
-                                            If Not sarnane.Contains(variantsona) Then
-                                                sarnane = sarnane & variantsona
+                                            If Not sõnaliigid.Contains(variantsona) Then
+                                                sõnaliigid = sõnaliigid & variantsona
                                             End If
                                         Next oneVariantv
                                     Else
@@ -263,8 +263,8 @@ Partial Public Class frmMain
                                         tüübiosad = strTüüp_.Split("?"c)
                                         For Each oneVariantv In tüübiosad
                                             variantsona = oneVariantv.Substring(oneVariantv.IndexOf("_") + 1)
-                                            If Not sarnane.Contains(variantsona) Then
-                                                sarnane = sarnane & variantsona
+                                            If Not sõnaliigid.Contains(variantsona) Then
+                                                sõnaliigid = sõnaliigid & variantsona
                                             End If
                                         Next oneVariantv
                                     End If
@@ -476,10 +476,10 @@ Partial Public Class frmMain
                                                     End If
                                                 End If
                                             End If
-                                            ' eersnane gathers marker and code per row, for
+                                            ' koodid gathers marker and code per row, for
                                             ' example "~22~23". When not merging, the marker is
-                                            ' empty and eersnane is not written.
-                                            eersnane = eersnane & strBaasvariant & strKood
+                                            ' empty and koodid is not written.
+                                            koodid = koodid & strBaasvariant & strKood
                                             If Not flagLibamine AndAlso map1.Count > 0 Then
                                                 Dim strFinal As String
                                                 strFinal = String.Empty
@@ -534,8 +534,8 @@ Partial Public Class frmMain
                                             ' Drops the leading marker. For example, "~22~23"
                                             ' becomes "22~23". It is never empty here, because the
                                             ' merge path always sets a marker.
-                                            eersnane = eersnane.Substring(1)
-                                            Dim strLiik As String = sarnane
+                                            koodid = koodid.Substring(1)
+                                            Dim strLiik As String = sõnaliigid
                                             Dim tüüp0() As String
                                             ' Only a kind string of exactly "V" selects the verb
                                             ' tags. Any other value, such as "SV", uses the noun
@@ -568,7 +568,7 @@ Partial Public Class frmMain
                                             svNodee.InnerText = flagTyyp & strTõmmis
                                             mtgNodee = CType(grgNode.AppendChild(xmlDok.CreateNode(Xml.XmlNodeType.Element, strNamespacePrefix, _
                                                              "mt", strNamespaceURI)), Xml.XmlElement)
-                                            mtgNodee.InnerText = eersnane
+                                            mtgNodee.InnerText = koodid
                                             Dim de As Integer
                                             For de = 0 To strLiik.Length - 1
                                                 Dim sl As Char = strLiik.Chars(de)
