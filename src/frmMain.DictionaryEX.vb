@@ -209,8 +209,8 @@ Partial Public Class frmMain
 
                     Dim tuleneLemma As String
                     tuleneLemma = String.Empty
-                    Dim pealikuKask As String
-                    pealikuKask = String.Empty
+                    Dim mitmus As String
+                    mitmus = String.Empty
                     Dim suhe As String
                     suhe = String.Empty
                     strLemmaV = String.Empty
@@ -230,7 +230,7 @@ Partial Public Class frmMain
                         If strLemmaTmp = String.Empty Then Continue For
                         If prevLemmas.Contains(";" & strLemmaTmp & ";") Then Continue For
                         prevLemmas &= strLemmaTmp & ";"
-                        pealikuKask = ""
+                        mitmus = ""
                         suhe = ""
                         strLemmaV = strLemmaTmp
                         ' The prefixes are stripped in the fixed order "¡", "?", "+". A lemma like
@@ -238,7 +238,7 @@ Partial Public Class frmMain
                         ' is put in front of the mk text.
                         If strLemmaTmp.StartsWith("¡") Then
                             strLemmaTmp = strLemmaTmp.Substring(1)
-                            pealikuKask = "pl"
+                            mitmus = "pl"
                         End If
                         If strLemmaTmp.StartsWith("?") Then
                             strLemmaTmp = strLemmaTmp.Substring(1)
@@ -643,11 +643,11 @@ Partial Public Class frmMain
                                                     nodeSL.InnerText = getEXSSl(singleChar)
                                                 Next
 
-                                                If pealikuKask = "pl" Then
+                                                If mitmus = "pl" Then
                                                     Dim nodeVK As XmlElement = nodeMg.SelectSingleNode("x:vk", nsMgr)
                                                     If nodeVK Is Nothing Then
                                                         nodeVK = nodeMg.InsertBefore(xmlDoc.CreateNode(XmlNodeType.Element, xPrefix, "vk", xNamespace), newGRP)
-                                                        nodeVK.InnerText = pealikuKask
+                                                        nodeVK.InnerText = mitmus
                                                     End If
                                                 End If
                                                 Dim newGRP_att_g As XmlAttribute = newGRP.SetAttributeNode(xmlDoc.CreateNode(XmlNodeType.Attribute, xPrefix, "g", xNamespace))
@@ -718,11 +718,11 @@ Partial Public Class frmMain
                                                 nodeSL.InnerText = getEXSSl(singleChar)
                                             Next
 
-                                            If pealikuKask = "pl" Then
+                                            If mitmus = "pl" Then
                                                 Dim nodeVK As XmlElement = nodeMg.SelectSingleNode("x:vk", nsMgr)
                                                 If nodeVK Is Nothing Then
                                                     nodeVK = nodeMg.InsertBefore(xmlDoc.CreateNode(XmlNodeType.Element, xPrefix, "vk", xNamespace), nodeGRP)
-                                                    nodeVK.InnerText = pealikuKask
+                                                    nodeVK.InnerText = mitmus
                                                 End If
                                             End If
 

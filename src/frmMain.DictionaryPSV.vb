@@ -19,7 +19,7 @@ Partial Public Class frmMain
 
         Dim path, filename, taag, xmlnsep, namespaceuri As String
         Dim arv, muutvorme As Integer
-        Dim lõpetaminePalun As Date
+        Dim algus As Date
         Dim nsManager As System.Xml.XmlNamespaceManager
 
         Dim filenameFull As String = OpenDialog.FileNames(0)
@@ -88,7 +88,7 @@ Partial Public Class frmMain
         nsManager = New Xml.XmlNamespaceManager(syn.NameTable)
         nsManager.AddNamespace("c", namespaceuri)
 
-        lõpetaminePalun = Now
+        algus = Now
         ' The form stays disabled until every volume is written, and is enabled again even when
         ' the run fails.
         Me.Enabled = False
@@ -161,13 +161,13 @@ Partial Public Class frmMain
                     Dim vvar As String = getLemmasForSyn(pealiniSõna)
 
                     If vvar.Length <> 0 Then
-                        Dim allikas, vvv As String
+                        Dim mitmus, vvv As String
                         Dim vvvm8tete As String
                         Dim liitsõnavariant, verhindex As String
                         Dim morfotekst As String
 
                         morfotekst = String.Empty
-                        allikas = String.Empty
+                        mitmus = String.Empty
                         liitsõnavariant = String.Empty
                         vvv = String.Empty
                         arv = 0
@@ -186,7 +186,7 @@ Partial Public Class frmMain
                             ' matching inside a longer one.
                             If sõnad0.Contains(";" & word & ";") Then Continue For Else sõnad0 += word & ";"
 
-                            allikas = ""
+                            mitmus = ""
                             liitsõnavariant = ""
                             vvv = word
                             ' Markers are stripped in a fixed order: "¡", then "?", then "+". So
@@ -194,7 +194,7 @@ Partial Public Class frmMain
                             ' a vk element, and "+" sets kl to "ls" for this lemma only.
                             If vvv.StartsWith("¡") Then
                                 vvv = vvv.Substring(1)
-                                allikas = "pl"
+                                mitmus = "pl"
                             End If
                             If vvv.StartsWith("?") Then vvv = vvv.Substring(1)
 
@@ -459,13 +459,12 @@ Partial Public Class frmMain
                                             End If
 
                                             If Not is_loigitav And predValues.Count > 0 Then
-                                                Dim c1nde As System.Xml.XmlElement = Nothing
                                                 Dim mfpNode As System.Xml.XmlElement
 
                                                 ' With a reference node of Nothing, InsertBefore
                                                 ' appends, so each new mfp becomes the last child of
                                                 ' mg, after anything already there.
-                                                mfpNode = CType(element_mg.InsertBefore(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "mfp", namespaceuri), c1nde), System.Xml.XmlElement)
+                                                mfpNode = CType(element_mg.InsertBefore(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "mfp", namespaceuri), Nothing), System.Xml.XmlElement)
                                                 Dim au As Xml.XmlAttribute = mfpNode.SetAttributeNode(CType(syn.CreateNode(Xml.XmlNodeType.Attribute, xmlnsep, "g", namespaceuri), Xml.XmlAttribute))
                                                 au.Value = "g"
                                                 If liik <> "" Then
@@ -604,13 +603,13 @@ Partial Public Class frmMain
                                                     xsek1.InnerText = CStr(info(p_lviide))
                                                 Next
 
-                                                If allikas = "pl" Then
+                                                If mitmus = "pl" Then
                                                     ' vk is inserted as the first child of mfp, ahead of
                                                     ' the groups.
                                                     Dim ke As Xml.XmlElement = CType(mfpNode.InsertBefore(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "vk", namespaceuri), mfpNode.FirstChild), Xml.XmlElement)
                                                     Dim uusv As Xml.XmlAttribute = ke.SetAttributeNode(CType(syn.CreateNode(Xml.XmlNodeType.Attribute, xmlnsep, "g", namespaceuri), Xml.XmlAttribute))
                                                     uusv.Value = "g"
-                                                    ke.InnerText = allikas
+                                                    ke.InnerText = mitmus
                                                 End If
 
                                                 ' A new list makes the next matching line build its
@@ -634,10 +633,9 @@ Partial Public Class frmMain
                                                     p_elemendidL = algvorm_vv_pl_gr.Substring(1, algvorm_vv_pl_gr.Length - 2).Split(";"c)
                                             End Select
 
-                                            Dim c1nde As System.Xml.XmlElement = Nothing
                                             Dim mfpNode As System.Xml.XmlElement
 
-                                            mfpNode = CType(element_mg.InsertBefore(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "mfp", namespaceuri), c1nde), System.Xml.XmlElement)
+                                            mfpNode = CType(element_mg.InsertBefore(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "mfp", namespaceuri), Nothing), System.Xml.XmlElement)
                                             Dim au As Xml.XmlAttribute = mfpNode.SetAttributeNode(CType(syn.CreateNode(Xml.XmlNodeType.Attribute, xmlnsep, "g", namespaceuri), Xml.XmlAttribute))
                                             au.Value = "g"
                                             If liik <> "" Then
@@ -730,20 +728,20 @@ Partial Public Class frmMain
                                                 If Not sek.HasChildNodes Then sek.ParentNode.RemoveChild(sek)
                                             End If
 
-                                            Dim x20a0 As System.Xml.XmlElement = CType(mfpNode.AppendChild(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "mt", namespaceuri)), System.Xml.XmlElement)
+                                            Dim mtNode As System.Xml.XmlElement = CType(mfpNode.AppendChild(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "mt", namespaceuri)), System.Xml.XmlElement)
                                             ' Here mt holds the rebuilt index, such as "28~27?",
                                             ' rather than a single class.
-                                            x20a0.InnerText = klassid
+                                            mtNode.InnerText = klassid
                                             For p_lviide As Integer = 0 To klss1.Length - 1
                                                 Dim x1 As System.Xml.XmlElement = CType(mfpNode.AppendChild(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "sl", namespaceuri)), System.Xml.XmlElement)
                                                 x1.InnerText = CStr(klss1(p_lviide))
                                             Next
 
-                                            If allikas = "pl" Then
+                                            If mitmus = "pl" Then
                                                 Dim x2 As System.Xml.XmlElement = CType(mfpNode.InsertBefore(syn.CreateNode(Xml.XmlNodeType.Element, xmlnsep, "vk", namespaceuri), mfpNode.FirstChild), System.Xml.XmlElement)
                                                 Dim xax As Xml.XmlAttribute = x2.SetAttributeNode(CType(syn.CreateNode(Xml.XmlNodeType.Attribute, xmlnsep, "g", namespaceuri), Xml.XmlAttribute))
                                                 xax.Value = "g"
-                                                x2.InnerText = allikas
+                                                x2.InnerText = mitmus
                                             End If
 
                                             cnt_valjunud_mskirjeid += 1
@@ -788,10 +786,10 @@ Partial Public Class frmMain
         End Try
 
         ' Hours excludes whole days, so a run longer than 24 hours reports its hours modulo 24.
-        Dim lõpetamineExpectBy As TimeSpan = Now.Subtract(lõpetaminePalun)
-        Console.WriteLine() : Console.WriteLine("OK ... " & String.Format("{0}h, {1}m, {2}s", lõpetamineExpectBy.Hours, lõpetamineExpectBy.Minutes, lõpetamineExpectBy.Seconds)) : Console.WriteLine()
+        Dim kestus As TimeSpan = Now.Subtract(algus)
+        Console.WriteLine() : Console.WriteLine("OK ... " & String.Format("{0}h, {1}m, {2}s", kestus.Hours, kestus.Minutes, kestus.Seconds)) : Console.WriteLine()
         MsgBox("OK..." & vbCrLf & _
-               String.Format("{0}h, {1}m, {2}s", lõpetamineExpectBy.Hours, lõpetamineExpectBy.Minutes, lõpetamineExpectBy.Seconds))
+               String.Format("{0}h, {1}m, {2}s", kestus.Hours, kestus.Minutes, kestus.Seconds))
     End Sub
 
 End Class
