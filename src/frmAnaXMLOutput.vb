@@ -292,11 +292,11 @@ Public Class frmAnaXMLOutput
 
         Dim xRead As XmlReader = XmlReader.Create(dlgOFD.FileName)
         Dim xmlSchVer As String = String.Empty
-        Dim aparagh As Integer = 0
-        Dim xPars As Integer = 0
-        Dim uhelSona As Integer = 0
-        Dim xMG As Integer = 0
-        Dim mgUnclr As Integer = 0
+        Dim lõike As Integer = 0
+        Dim lauseid As Integer = 0
+        Dim sõnu As Integer = 0
+        Dim mgArv As Integer = 0
+        Dim üheseid As Integer = 0
         ' Elements are matched by Name, which includes any prefix, so only unprefixed dok, P, L, S
         ' and mg are counted. A file that is not well-formed XML is reported and not taken into use.
         Try
@@ -312,26 +312,26 @@ Public Class frmAnaXMLOutput
                     End If
                 ElseIf xRead.Name = "P" Then
                     If xRead.IsStartElement = True Then
-                        aparagh = aparagh + 1
+                        lõike = lõike + 1
                     End If
                 ElseIf xRead.Name = "L" Then
                     If xRead.IsStartElement Then
-                        xPars = xPars + 1
+                        lauseid = lauseid + 1
                     End If
                 ElseIf xRead.Name = "S" Then
                     If xRead.IsStartElement Then
-                        uhelSona = uhelSona + 1
+                        sõnu = sõnu + 1
                     ElseIf xRead.NodeType = XmlNodeType.EndElement Then
-                        ' xMG counts the mg children of the current S. A word closing with exactly one
+                        ' mgArv counts the mg children of the current S. A word closing with exactly one
                         ' mg counts as unambiguous, and the count restarts for the next S.
-                        If xMG = 1 Then
-                            mgUnclr = mgUnclr + 1
+                        If mgArv = 1 Then
+                            üheseid = üheseid + 1
                         End If
-                        xMG = 0
+                        mgArv = 0
                     End If
                 ElseIf xRead.Name = "mg" Then
                     If xRead.IsStartElement Then
-                        xMG = xMG + 1
+                        mgArv = mgArv + 1
                     End If
                 End If
             End While
@@ -377,9 +377,9 @@ Public Class frmAnaXMLOutput
         tsBtnPuhasTekst.Enabled = True
         cbOutElement.Enabled = True
         Text = "Analüüsi XML väljund: """ & xmlFail.Substring(xmlFail.LastIndexOf("\") + 1) & """"
-        ' The share is mgUnclr / uhelSona, for example 45 of 60 words shown as 75 %. With no S
+        ' The share is üheseid / sõnu, for example 45 of 60 words shown as 75 %. With no S
         ' elements this is 0/0, a Double NaN, not an exception.
-        slInfo.Text = String.Format("XML: {0} lõiku; {1} lauset; {2} sõna, neist {3:P0} üheselt analüüsitud.", aparagh, xPars, uhelSona, mgUnclr / uhelSona)
+        slInfo.Text = String.Format("XML: {0} lõiku; {1} lauset; {2} sõna, neist {3:P0} üheselt analüüsitud.", lõike, lauseid, sõnu, üheseid / sõnu)
     End Sub
 
     ' Näita analüüsitud teksti
